@@ -563,7 +563,7 @@ JK_ERR_HANDLER:
 
             JK_LogWritterText(ex, "FrmConformForNewVersion_SelfCheck")
             Try
-                TraceLog.WriteException("SelfCheck.MenuOpen.Exception", ex, "")
+                GlobalErrorHandler.LogMessageException("SelfCheck.MenuOpen.Exception", ex, "")
             Catch
             End Try
 

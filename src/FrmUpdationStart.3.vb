@@ -512,6 +512,13 @@ Partial Public Class FrmUpdationStart
         End Try
 
     End Sub
+
+    ''' <summary>
+    ''' Posted to the UI thread by jkHandleDowork: downloads and installs the packages found.
+    ''' </summary>
+    Private Sub jkoperationkswj(ByVal state As Object)
+        DownloadAll(jkDownloadFile, SourcePath)
+    End Sub
     ''' <summary>
     ''' A trailing separator is added so that a base of "...\Download" does not also accept a
     ''' sibling such as "...\DownloadOld\x.dll". A rooted name replaces the base in Path.Combine and

@@ -51,7 +51,11 @@ Module MainModule
         ' Kill any remaining background service process before startup.
         StopBackgroundServiceForcefully()
 
-        FrmUpdationStart.CheckAndDeleteAutoBackupServiceExe()
+        Try
+            FrmUpdationStart.CheckAndDeleteAutoBackupServiceExe()
+        Catch
+            ' service control is not available everywhere (not under Mono)
+        End Try
 
         '╔═════════════════════════════════════════════════════════════╗
         '║ Add Error Handling                                         ║
