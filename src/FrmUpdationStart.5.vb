@@ -467,7 +467,7 @@ Partial Public Class FrmUpdationStart
                 If normalizedFileName.Contains("PMSUPDATER") OrElse normalizedFileName.Contains("AUTOBACKUPSERVICE") OrElse normalizedFileName.Contains("ICSHARPCODE.SHARPZIPLIB") Then
                     Continue For
                 End If
-                Dim relativePath As String = updateFile.Substring(updateFolder.Length).TrimStart("\"c)
+                Dim relativePath As String = updateFile.Substring(updateFolder.Length).TrimStart("\"c, "/"c)
                 If relativePath.StartsWith("_extract", StringComparison.OrdinalIgnoreCase) Then
                     Continue For
                 End If
