@@ -539,7 +539,7 @@ Module MainModule
 
             For i As Integer = 0 To vOld.Count - 1
                 If vOld(i) <> vNew(i) Then
-                    Return Math.Sign(vNew(i) - vOld(i))
+                    Return Math.Sign(vOld(i) - vNew(i))
                 End If
             Next
             Return 0
