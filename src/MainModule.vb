@@ -69,6 +69,15 @@ Module MainModule
         If PrevInstance() Then Exit Sub
 
         Dim startupResult = BuildStartupResultFromCommandLine(Environment.GetCommandLineArgs())
+        If IsCommandModeRun() Then
+            CommandModeConsole.EnsureConsoleAttached()
+            CommandModeConsole.PrepareInteractiveOptions(startupResult.InstallPath)
+            startupResult.InstallPath = CliOptions.InstallPathOverride
+            If CliOptions.AutoInstall Then CommandLineAutoInstall = True
+            If Not String.IsNullOrWhiteSpace(CliOptions.ServerOverrideValue) Then
+                CommandLineSourceOverride = CommandModeServerResolver.Resolve(CliOptions.ServerOverrideValue, SourcePath, AddressOf GetServerUrlIfPasswordValid)
+            End If
+        End If
 
         RunUpdateProcess(startupResult)
     End Sub
