@@ -175,6 +175,10 @@ Partial Public Class FrmUpdationStart
     End Sub
 
     Private Sub FrmUpdationStart_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        ' Closing this window ends the run. Under Mono the quit message that Close and
+        ' Application.Exit post can be lost once the main window is gone, leaving the process
+        ' running with no window.
+        End
     End Sub
 
     Private Sub DownloadFileCallBack2(sender As Object, e As AsyncCompletedEventArgs, Optional MissingOnly As Boolean = False)
