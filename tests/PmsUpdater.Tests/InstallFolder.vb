@@ -37,6 +37,15 @@ Friend Class InstallFolder
     End Property
 
     ''' <summary>
+    ''' Starts the program and leaves it running, for a test that works its windows.
+    ''' </summary>
+    Public Function Start(arguments As String) As Process
+        Dim info As New ProcessStartInfo("mono", "PmsUpdater.exe " & arguments) With {.WorkingDirectory = Folder, .UseShellExecute = False}
+        info.EnvironmentVariables("MONO_IOMAP") = "all"
+        Return Process.Start(info)
+    End Function
+
+    ''' <summary>
     ''' Runs the program to its end and returns what it wrote to standard output; input, when
     ''' given, is typed at its prompts.
     ''' </summary>

@@ -1,0 +1,52 @@
+''' <summary>
+''' Works the program's windows on the test display as a person would, through xdotool.
+''' </summary>
+Friend Module Desktop
+    Private Function Xdotool(arguments As String) As String
+        Dim info As New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using tool As Process = Process.Start(info)
+            Dim output As String = tool.StandardOutput.ReadToEnd()
+            tool.WaitForExit()
+            Return output.Trim()
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' The first window whose title is exactly title, waiting up to 30 seconds for it.
+    ''' </summary>
+    Public Function WaitForWindow(title As String) As String
+        Dim until As Date = Date.Now.AddSeconds(30)
+        Do
+            Dim found As String = Xdotool("search --name ""^" & title & "$""")
+            If found <> "" Then Return found.Split({vbLf}, StringSplitOptions.None)(0)
+            Threading.Thread.Sleep(250)
+        Loop While Date.Now < until
+        Throw New TimeoutException("No window " & title)
+    End Function
+
+    ''' <summary>
+    ''' Clicks at x, y of the window, in its own pixels.
+    ''' </summary>
+    Public Sub Click(window As String, x As Integer, y As Integer)
+        Xdotool("mousemove --window " & window & " " & x & " " & y & " click 1")
+        Threading.Thread.Sleep(500)
+    End Sub
+
+    Public Sub Type(text As String)
+        Xdotool("type --delay 20 """ & text & """")
+        Xdotool("key Return")
+    End Sub
+
+    ''' <summary>
+    ''' Answers OK to every message box until the program ends.
+    ''' </summary>
+    Public Sub AcknowledgeUntilExit(program As Process)
+        Dim until As Date = Date.Now.AddSeconds(60)
+        While Not program.WaitForExit(500) AndAlso Date.Now < until
+            For Each ok In Xdotool("search --name ""^OK$""").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                Click(ok, 5, 5)
+            Next
+        End While
+        If Not program.HasExited Then program.Kill()
+    End Sub
+End Module

@@ -1,0 +1,49 @@
+''' <summary>
+''' The confirmation form's buttons and menu, clicked on the test display.
+''' </summary>
+Public Class FormRunTests
+    ' Places on the confirmation form ("Form2"), in its pixels on the test display.
+    Private Const LaterX As Integer = 410, LaterY As Integer = 360
+    Private Const MenuX As Integer = 15, MenuY As Integer = 122
+    Private Const RefreshX As Integer = 105, RefreshY As Integer = 146
+
+    Private Shared Function PrepareNewerReports() As InstallFolder
+        Dim install As New InstallFolder()
+        install.Write("updater.xml", Manifest("Reports.zip=1.0").ToString())
+        install.Write("Reports.txt", "old reports")
+        PutManifest(Source & "updater.xml", "Reports.zip=1.1")
+        PutPackage(Source & "Reports.zip", "Reports.txt", "new reports")
+        Return install
+    End Function
+
+    <Fact>
+    Public Sub LaterStopsThenRestartsTheAutoCheckAndExits()
+        Using install = PrepareNewerReports(), program = install.Start("")
+            Click(WaitForWindow("Form2"), LaterX, LaterY)
+            AcknowledgeUntilExit(program)
+
+            Assert.True(program.HasExited)
+            Assert.Equal("START", install.Read("AUPatch/aucheckstate.dat").Trim())
+            Assert.Contains("installutil.exe", install.Read("InstallService.bat"))
+            Assert.Contains("installutil.exe", install.Read("UnInstallService.bat"))
+            Assert.Equal("old reports", install.Read("Reports.txt"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RefreshAutoUpdateDeletesTheDownloadsThenInstalls()
+        Using install = PrepareNewerReports(), program = install.Start("")
+            SetCredentials("1|PMS|admin|PMS|")
+            Dim form As String = WaitForWindow("Form2")
+            Click(form, MenuX, MenuY)
+            Click(form, RefreshX, RefreshY)
+            WaitForWindow("Administrator Password")
+
+            Assert.False(Directory.Exists(install.FilePath("AUPatch")))
+            Type("admin")
+            Assert.True(program.WaitForExit(60000))
+            Assert.Equal("new reports", install.Read("Reports.txt"))
+            Assert.True(install.ProductStarted)
+        End Using
+    End Sub
+End Class
