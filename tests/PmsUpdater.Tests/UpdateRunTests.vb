@@ -131,4 +131,19 @@ Public Class UpdateRunTests
             Assert.Equal("new reports from " & mirror, install.Read("Reports.txt"))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ManifestMissingOnTheServerEndsTheRunAndErrorLogARecordsIt()
+        Using install As New InstallFolder()
+            install.Write("ErrorLogA.txt", "")
+            Remove(Source & "updater.xml")
+
+            install.Run("")
+
+            Assert.Contains("RunUpdateProcess.SourceFileUnavailable", install.Read("OPERATION/PMSWNET.txt"))
+            Assert.Contains("RunUpdateProcess.SourceFileUnavailable", install.Read("ErrorLogMessage.txt"))
+            Assert.Contains("""function"": ""RunUpdateProcess.SourceFileUnavailable""", install.Read("ErrorLog.txt"))
+            Assert.False(File.Exists(install.FilePath("AUPatch/updater.xml")))
+        End Using
+    End Sub
 End Class
