@@ -11,17 +11,22 @@ Friend Module Desktop
         End Using
     End Function
 
+    Private Function FindWindows(title As String) As String()
+        Return Xdotool("search --onlyvisible --name ""^" & title & "$""").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
     ''' <summary>
-    ''' The first window whose title is exactly title, waiting up to 30 seconds for it.
+    ''' The visible window whose title is exactly title, waiting up to 30 seconds for it. A form
+    ''' may make its window anew while it loads, so the window is looked up again once settled.
     ''' </summary>
     Public Function WaitForWindow(title As String) As String
         Dim until As Date = Date.Now.AddSeconds(30)
-        Do
-            Dim found As String = Xdotool("search --name ""^" & title & "$""")
-            If found <> "" Then Return found.Split({vbLf}, StringSplitOptions.None)(0)
+        While FindWindows(title).Length = 0
+            If Date.Now > until Then Throw New TimeoutException("No window " & title)
             Threading.Thread.Sleep(250)
-        Loop While Date.Now < until
-        Throw New TimeoutException("No window " & title)
+        End While
+        Threading.Thread.Sleep(1500)
+        Return FindWindows(title).Last()
     End Function
 
     ''' <summary>
@@ -43,7 +48,7 @@ Friend Module Desktop
     Public Sub AcknowledgeUntilExit(program As Process)
         Dim until As Date = Date.Now.AddSeconds(60)
         While Not program.WaitForExit(500) AndAlso Date.Now < until
-            For Each ok In Xdotool("search --name ""^OK$""").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+            For Each ok In FindWindows("OK")
                 Click(ok, 5, 5)
             Next
         End While
