@@ -4,6 +4,7 @@
 Public Class FormRunTests
     ' Places on the confirmation form ("Form2"), in its pixels on the test display.
     Private Const LaterX As Integer = 410, LaterY As Integer = 360
+    Private Const CloseX As Integer = 565, CloseY As Integer = 16
     Private Const MenuX As Integer = 15, MenuY As Integer = 122
     Private Const RefreshX As Integer = 105, RefreshY As Integer = 146
 
@@ -18,7 +19,8 @@ Public Class FormRunTests
 
     <Fact>
     Public Sub LaterStopsThenRestartsTheAutoCheckAndExits()
-        Using install = PrepareNewerReports(), program = install.Start("")
+        Using install = PrepareNewerReports()
+            Dim program As Process = install.Start("")
             Click(WaitForWindow("Form2"), LaterX, LaterY)
             AcknowledgeUntilExit(program)
 
@@ -31,8 +33,20 @@ Public Class FormRunTests
     End Sub
 
     <Fact>
+    Public Sub CloseButtonEndsTheProgramWithoutInstalling()
+        Using install = PrepareNewerReports()
+            Dim program As Process = install.Start("")
+            Click(WaitForWindow("Form2"), CloseX, CloseY)
+
+            Assert.True(program.WaitForExit(30000))
+            Assert.Equal("old reports", install.Read("Reports.txt"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RefreshAutoUpdateDeletesTheDownloadsThenInstalls()
-        Using install = PrepareNewerReports(), program = install.Start("")
+        Using install = PrepareNewerReports()
+            Dim program As Process = install.Start("")
             SetCredentials("1|PMS|admin|PMS|")
             Dim form As String = WaitForWindow("Form2")
             Click(form, MenuX, MenuY)

@@ -6,6 +6,7 @@
 Friend Class InstallFolder
     Implements IDisposable
 
+    Private _started As Process
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "pmsinstall-" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
@@ -42,7 +43,8 @@ Friend Class InstallFolder
     Public Function Start(arguments As String) As Process
         Dim info As New ProcessStartInfo("mono", "PmsUpdater.exe " & arguments) With {.WorkingDirectory = Folder, .UseShellExecute = False}
         info.EnvironmentVariables("MONO_IOMAP") = "all"
-        Return Process.Start(info)
+        _started = Process.Start(info)
+        Return _started
     End Function
 
     ''' <summary>
@@ -70,6 +72,7 @@ Friend Class InstallFolder
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        If _started IsNot Nothing AndAlso Not _started.HasExited Then _started.Kill()
         Try : Directory.Delete(Folder, True) : Catch : End Try
     End Sub
 End Class
