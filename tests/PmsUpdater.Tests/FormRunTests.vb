@@ -10,10 +10,7 @@ Public Class FormRunTests
 
     Private Shared Function PrepareNewerReports() As InstallFolder
         Dim install As New InstallFolder()
-        install.Write("updater.xml", Manifest("Reports.zip=1.0").ToString())
-        install.Write("Reports.txt", "old reports")
-        PutManifest(Source & "updater.xml", "Reports.zip=1.1")
-        PutPackage(Source & "Reports.zip", "Reports.txt", "new reports")
+        UpdateRunTests.PrepareNewerReports(install, Source)
         Return install
     End Function
 
@@ -56,7 +53,7 @@ Public Class FormRunTests
             Assert.False(Directory.Exists(install.FilePath("AUPatch")))
             Type("admin")
             Assert.True(program.WaitForExit(60000))
-            Assert.Equal("new reports", install.Read("Reports.txt"))
+            Assert.Equal("new reports from " & Source, install.Read("Reports.txt"))
             Assert.True(install.ProductStarted)
         End Using
     End Sub

@@ -9,7 +9,7 @@ Public Class UpdateRunTests
     ''' <summary>
     ''' The install folder has Reports.zip 1.0 installed; source serves Reports.zip 1.1.
     ''' </summary>
-    Private Shared Sub PrepareNewerReports(install As InstallFolder, source As String)
+    Friend Shared Sub PrepareNewerReports(install As InstallFolder, source As String)
         install.Write("updater.xml", Manifest("Reports.zip=1.0").ToString())
         install.Write("Reports.txt", "old reports")
         PutManifest(source & "updater.xml", "Reports.zip=1.1")
