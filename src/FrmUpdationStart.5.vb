@@ -203,10 +203,7 @@ Partial Public Class FrmUpdationStart
                         End If
                     Catch extractException As Exception
                         GlobalErrorHandler.LogMessageException("DownloadFileUnzip.ExtractException | Zip=" & strpackagePath_, extractException, My.Application.Info.DirectoryPath)
-                        Try
-                        Catch zipOpenException As Exception
-                            failedPackage = If(String.IsNullOrEmpty(failedPackage), strpackagePath_, failedPackage & "|pms|" & strpackagePath_)
-                        End Try
+                        failedPackage = If(String.IsNullOrEmpty(failedPackage), strpackagePath_, failedPackage & "|pms|" & strpackagePath_)
                     End Try
                     pbrDownload.Increment(1)
                     Application.DoEvents()
@@ -246,6 +243,9 @@ Partial Public Class FrmUpdationStart
                     End If
                     If Not isInstalledValidated Then
                         Throw New Exception("Installed file validation failed. Local updater.xml will not be updated.")
+                    End If
+                    If Not String.IsNullOrEmpty(failedPackage) Then
+                        Throw New Exception("Package could not be extracted: " & failedPackage & ". Local updater.xml will not be updated.")
                     End If
                     If Not EnsureRequiredLaunchExecutable() Then
                         Throw New Exception("Required launch executable is missing and could not be restored.")

@@ -36,6 +36,25 @@ Public Class UpdateRunTests
     End Sub
 
     <Fact>
+    Public Sub PackageThatFailsToExtractFailsTheInstallAndKeepsTheLocalManifest()
+        Using install As New InstallFolder(), zip As New MemoryStream()
+            PrepareNewerReports(install, Source)
+            Using archive As New Compression.ZipArchive(zip, Compression.ZipArchiveMode.Create, True)
+                archive.CreateEntry("Reports.txt")
+                archive.CreateEntry("Reports.txt")
+            End Using
+            Put(Source & "Reports.zip", zip.ToArray())
+            TakeMails()
+
+            install.Run("/autoinstall")
+
+            Assert.Equal("1.0", PackageVersion(install.FilePath("updater.xml"), "Reports.zip").Value)
+            Assert.DoesNotContain(TakeMails(), Function(m) m.Contains("AutoUpdate Information (Successful <"))
+            Assert.False(install.ProductStarted)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PackageMissingOnTheServerIsSkippedAndMarked()
         Using install As New InstallFolder()
             install.Write("updater.xml", Manifest("Tools.zip=1.0").ToString())
