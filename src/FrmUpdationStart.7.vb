@@ -36,10 +36,10 @@ Partial Public Class FrmUpdationStart
                 Try
                     ddirn = ddir.CreateSubdirectory(s.Name)
                 Catch ex As Exception
-                    ddirn = New IO.DirectoryInfo(sdir.FullName & "\" & s.Name)
+                    ddirn = New IO.DirectoryInfo(ddir.FullName & "\" & s.Name)
                 End Try
 
-                CopyFileInWorkingdir = CopyFileInWorkingdir(s.FullName, ddirn.FullName)
+                If CopyFileInWorkingdir(s.FullName, ddirn.FullName) Then CopyFileInWorkingdir = True
             Next
 
             Dim i As Integer

@@ -702,7 +702,7 @@ Module MainModule
                 Try
                     subDdir = Ddir.CreateSubdirectory(subSdir.Name)
                 Catch
-                    subDdir = New DirectoryInfo(Path.Combine(Sdir.FullName, subSdir.Name))
+                    subDdir = New DirectoryInfo(Path.Combine(Ddir.FullName, subSdir.Name))
                 End Try
                 CouldNotCopy = If(CopyFileInWorkingdir(subSdir.FullName, subDdir.FullName), True, CouldNotCopy)
             Next

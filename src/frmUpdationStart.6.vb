@@ -349,7 +349,7 @@ Partial Public Class FrmUpdationStart
                 ' CreateSubdirectory also succeeds when the folder already exists.
                 childDir = destDir.CreateSubdirectory(subDir.Name)
             Catch ex As Exception
-                childDir = New DirectoryInfo(sourceDir.FullName & "\" & subDir.Name)
+                childDir = New DirectoryInfo(destDir.FullName & "\" & subDir.Name)
             End Try
             ' Subfolders are copied before the files of this folder; each level recurses
             ' depth-first.
@@ -364,10 +364,10 @@ Partial Public Class FrmUpdationStart
             Try
                 If File.Exists(destFile.FullName) Then
                     If Not IsNothing(FileVersionInfo.GetVersionInfo(destFile.FullName).FileVersion) And Not IsNothing(FileVersionInfo.GetVersionInfo(destFile.FullName).FileVersion) Then
-                        ' An existing file is overwritten only when its version string does not
-                        ' compare as lower than the source's; otherwise it is left as is but still
+                        ' An existing file is overwritten only when the source's version is the same
+                        ' or higher, compared part by part; otherwise it is left as is but still
                         ' counted as handled.
-                        If Not (FileVersionInfo.GetVersionInfo(destFile.FullName).FileVersion < FileVersionInfo.GetVersionInfo(srcFile.FullName).FileVersion) Then
+                        If UpdateManifestComparer.CompareVersions(FileVersionInfo.GetVersionInfo(destFile.FullName).FileVersion, FileVersionInfo.GetVersionInfo(srcFile.FullName).FileVersion) >= 0 Then
                             srcFile.CopyTo(Path.Combine(destDir.FullName, srcFile.Name), True)
                             copied = 1
                         Else
@@ -386,7 +386,7 @@ Partial Public Class FrmUpdationStart
 
             ' Fallback for a file whose version check threw or found no version: the source
             ' overwrites it only when it is smaller than the file already there.
-            If copied = 0 Then
+            If copied = 0 AndAlso destFile.Exists Then
                 If srcFile.Length < destFile.Length Then
                     srcFile.CopyTo(Path.Combine(destDir.FullName, srcFile.Name), True)
                     copied = 1

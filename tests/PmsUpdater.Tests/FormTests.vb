@@ -27,6 +27,28 @@ Public Class FormTests
         Assert.Equal({".NET Framework 4.7.2", "No", "Installer missing"}, dotNet.Rows(0).Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)))
     End Sub
 
+    ''' <summary>
+    ''' The copy into the install folder (FrmUpdationStart's, and MainModule's after a restart)
+    ''' reports a subfolder it could not make, whichever subfolder comes last, and never sends
+    ''' that subfolder's copy back onto the source.
+    ''' </summary>
+    <Fact>
+    Public Sub CopyIntoTheInstallFolderReportsFailuresAndLeavesTheSourceAlone()
+        Dim updateFormCopy = GetType(FrmUpdationStart).GetMethod("CopyFileInWorkingdir", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Using form As New FrmUpdationStart()
+            For Each blocked In {"A", "B"}
+                Dim source As String = Path.Combine(InstallPath, "from" & blocked), target As String = Path.Combine(InstallPath, "to" & blocked)
+                Write("from" & blocked & "/A/a.txt", "a")
+                Write("from" & blocked & "/B/b.txt", "b")
+                Write("to" & blocked & "/" & blocked, "a file where the subfolder goes")
+
+                Assert.True(CBool(updateFormCopy.Invoke(form, {source, target})), blocked)
+                Assert.True(CopyFileInWorkingdir(source, target), blocked)
+                Assert.Equal(blocked.ToLower(), File.ReadAllText(Path.Combine(source, blocked, blocked.ToLower() & ".txt")))
+            Next
+        End Using
+    End Sub
+
     <Fact>
     Public Sub CancelRequestRemovesTheResumeMarkerAndTheExtractFolder()
         Dim folder As String = My.Application.Info.DirectoryPath
