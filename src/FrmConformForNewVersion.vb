@@ -375,15 +375,23 @@ JK_ERR_HANDLER:
         Dim updateAvailable As Boolean
         Dim summary As UpdateAvailabilitySummary
 
-        Using wc As New Net.WebClient()
-            Dim downloadFilePath As String = Path.Combine(My.Application.Info.DirectoryPath, downloadFolderName, "updater.xml")
-            wc.DownloadFile(SourceFile, downloadFilePath)
-        End Using
+        Try
+            Using wc As New Net.WebClient()
+                Dim downloadFilePath As String = Path.Combine(My.Application.Info.DirectoryPath, downloadFolderName, "updater.xml")
+                wc.DownloadFile(SourceFile, downloadFilePath)
+            End Using
+        Catch ex As Exception
+            JK_LogWritterText(ex, "FrmConformForNewVersion_txtpwd_KeyDown")
+            CloseWaitForm()
+            btnAllow.Enabled = True
+            MsgBox(ex.Message, vbInformation)
+            Return
+        End Try
 
         updateAvailable = CheckUpdate(SourcePath, "")
         summary = ShowUpdateSummary(serverDisplayName)
 
-        If updateAvailable AndAlso summary IsNot Nothing AndAlso summary.DownloadablePackages > 0 Then
+        If updateAvailable AndAlso (summary Is Nothing OrElse summary.DownloadablePackages > 0) Then
             Label2.Text = ConfirmationCaption
             RefreshPackageVersionLabels()
             btnAllow.Enabled = True

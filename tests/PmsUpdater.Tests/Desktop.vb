@@ -11,7 +11,7 @@ Friend Module Desktop
         End Using
     End Function
 
-    Private Function FindWindows(title As String) As String()
+    Public Function FindWindows(title As String) As String()
         Return Xdotool("search --onlyvisible --name ""^" & title & "$""").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
     End Function
 
@@ -30,10 +30,10 @@ Friend Module Desktop
     End Function
 
     ''' <summary>
-    ''' Clicks at x, y of the window, in its own pixels.
+    ''' Clicks at x, y of the window, in its own pixels, the given number of times.
     ''' </summary>
-    Public Sub Click(window As String, x As Integer, y As Integer)
-        Xdotool("mousemove --window " & window & " " & x & " " & y & " click 1")
+    Public Sub Click(window As String, x As Integer, y As Integer, Optional times As Integer = 1)
+        Xdotool("mousemove --window " & window & " " & x & " " & y & " click --repeat " & times & " 1")
         Threading.Thread.Sleep(500)
     End Sub
 

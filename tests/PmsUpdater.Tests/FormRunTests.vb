@@ -7,6 +7,7 @@ Public Class FormRunTests
     Private Const CloseX As Integer = 565, CloseY As Integer = 16
     Private Const MenuX As Integer = 15, MenuY As Integer = 122
     Private Const RefreshX As Integer = 105, RefreshY As Integer = 146
+    Private Const ServerLinkX As Integer = 490, ServerLinkY As Integer = 108
 
     Private Shared Function PrepareNewerReports() As InstallFolder
         Dim install As New InstallFolder()
@@ -37,6 +38,20 @@ Public Class FormRunTests
 
             Assert.True(program.WaitForExit(30000))
             Assert.Equal("old reports", install.Read("Reports.txt"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ServerPasswordWhoseServerFailsSaysSoAndClosesTheWaitScreen()
+        Using install = PrepareNewerReports()
+            SetCredentials("1|PMS|pw2|PMS|http://down.example/pms/")
+            Dim program As Process = install.Start("")
+            Click(WaitForWindow("Form2"), ServerLinkX, ServerLinkY, 2)
+            Type("pw2")
+            Click(WaitForWindow("OK"), 5, 5)
+
+            Assert.Empty(FindWindows("Compare Files On Server"))
+            Assert.False(program.HasExited)
         End Using
     End Sub
 
