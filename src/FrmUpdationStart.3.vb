@@ -235,8 +235,8 @@ Partial Public Class FrmUpdationStart
         pbrDownload.Maximum = 100
         Application.DoEvents()
 
-        ' The loop repeats only through Continue While in the Catch. Every other path leaves
-        ' through Exit While, Return or End.
+        ' The loop repeats only through Continue While in the Catch, at most once. Every other
+        ' path leaves through Exit While, Return or End.
         While True
             Try
                 Dim fp As String = My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\updater.xml"
@@ -466,14 +466,15 @@ Partial Public Class FrmUpdationStart
             Catch ex As Exception
                 JK_LogWritterText(ex, "FrmUpdationStart_DownloadFileCallBack29")
                 ' Matches on exception message text, so this branch depends on the message
-                ' wording.
-                If ex.Message.Contains("Root element is missing.") Then
+                ' wording. The manifest is downloaded again once, and waited for, before the retry.
+                If ex.Message.Contains("Root element is missing.") AndAlso ccheck = 0 Then
+                    ccheck += 1
                     System.IO.File.Delete(My.Application.Info.DirectoryPath & "\updater.xml")
                     Dim webclient1 As New WebClient
                     _activeDownloadClient = webclient1
                     Dim uri1 As New Uri(SourceFile)
                     Dim file1 As String = My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\updater.xml"
-                    webclient1.DownloadFileAsync(uri1, file1)
+                    Try : webclient1.DownloadFile(uri1, file1) : Catch : End Try
                     Continue While
 
                 Else
