@@ -8,6 +8,11 @@ Imports System.Windows.Forms
 ''' file, nothing is hooked and nothing is written.
 ''' </summary>
 Module GlobalErrorHandler
+    ''' <summary>
+    ''' Set while LogException writes ErrorLog.txt, so a failed write, which raises a first-chance
+    ''' exception of its own, is not logged again and again.
+    ''' </summary>
+    <ThreadStatic> Private _writingErrorLog As Boolean
 
     ''' <summary>
     ''' Flags are read once, when this runs. Creating a flag file later has no effect until this is
@@ -50,6 +55,7 @@ Module GlobalErrorHandler
     ''' in a popup. File write failures are ignored.
     ''' </summary>
     Public Sub LogException(sender As Object, e As FirstChanceExceptionEventArgs)
+        If _writingErrorLog Then Return
         Dim basePath As String = AppDomain.CurrentDomain.BaseDirectory
 
         Dim errorFilePath As String = Path.Combine(basePath, "ErrorLog.txt")
@@ -126,9 +132,12 @@ Module GlobalErrorHandler
         End If
 
         Try
+            _writingErrorLog = True
             File.AppendAllText(errorFilePath, logEntry)
         Catch
             ' Handle logging in case of error
+        Finally
+            _writingErrorLog = False
         End Try
 
     End Sub
