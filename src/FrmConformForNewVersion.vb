@@ -24,23 +24,24 @@ Public Class FrmConformForNewVersion
         ' and we asked this action during update so in this case closing the software is not required.
 
         Dim serviceController As New ServiceProcess.ServiceController("WinServiceAUNet4")
-        If serviceController.Status = ServiceProcess.ServiceControllerStatus.Running OrElse
-            serviceController.Status = ServiceProcess.ServiceControllerStatus.StartPending Then
+        ' Read once: when the read fails, Resume Next goes on with no status and the stop is skipped.
+        Dim serviceStatus As ServiceProcess.ServiceControllerStatus = serviceController.Status
+        If serviceStatus = ServiceProcess.ServiceControllerStatus.Running OrElse
+            serviceStatus = ServiceProcess.ServiceControllerStatus.StartPending Then
             serviceController.Stop()
         End If
         ' Proceed with the un-installation
         If objJK.FileExists(My.Application.Info.DirectoryPath & "\UnInstallService.bat") = True Then
             ScriptPath = My.Application.Info.DirectoryPath & "\UnInstallService.bat"
-            ProcID = Shell(ScriptPath, AppWinStyle.Hide, False)
+            ProcID = Shell(ScriptPath, AppWinStyle.Hide, True, 30000)
         Else
             s = objJK.CreateTextFile(My.Application.Info.DirectoryPath & "\UnInstallService.bat", True)
             s.WriteLine("set installutil=""C:\Windows\Microsoft.NET\Framework\v4.0.30319\installutil.exe""")
             s.WriteLine("set service=WinServiceAUNet4.exe")
             s.WriteLine("%installutil% -u %~dp0\%service%")
-            s.WriteLine("pause")
             s.Close()
             ScriptPath = My.Application.Info.DirectoryPath & "\UnInstallService.bat"
-            ProcID = Shell(ScriptPath, AppWinStyle.Hide, False)
+            ProcID = Shell(ScriptPath, AppWinStyle.Hide, True, 30000)
         End If
         If objJK.FileExists(My.Application.Info.DirectoryPath & "\InstallService.bat") = True Then
             ScriptPath = My.Application.Info.DirectoryPath & "\InstallService.bat"
@@ -54,7 +55,6 @@ Public Class FrmConformForNewVersion
             s.WriteLine("set installutil=""C:\Windows\Microsoft.NET\Framework\v4.0.30319\installutil.exe""")
             s.WriteLine("set service=WinServiceAUNet4.exe")
             s.WriteLine("%installutil% %~dp0\%service%")
-            s.WriteLine("pause")
             s.Close()
             ScriptPath = My.Application.Info.DirectoryPath & "\InstallService.bat"
             ProcID = Shell(ScriptPath, AppWinStyle.Hide, False)

@@ -682,7 +682,6 @@ Module MainModule
                 al_api7.WriteLine("set installutil=""C:\Windows\Microsoft.NET\Framework\v4.0.30319\installutil.exe""")
                 al_api7.WriteLine("set service=WinServiceAUNet4.exe")
                 al_api7.WriteLine("%installutil% -u %~dp0\%service%")
-                al_api7.WriteLine("pause")
                 al_api7.Close()
 
                 Shell(unistalll_path, AppWinStyle.Hide, False)
