@@ -15,6 +15,7 @@ Partial Public Class FrmRestartRequired
     Public Shared Function ShowRestartPrompt(owner As IWin32Window, messageText As String, Optional countdownSeconds As Integer = 60) As Boolean
         Using prompt As New FrmRestartRequired(messageText, countdownSeconds)
             prompt.ShowDialog(owner)
+            prompt._timer.Dispose()
             ' Closing by the title bar or Alt+F4 leaves _restartNow False, so it counts as restart
             ' later.
             Return prompt._restartNow

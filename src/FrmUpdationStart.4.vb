@@ -189,7 +189,7 @@ Partial Public Class FrmUpdationStart
                     pbrDownload.Maximum = filesNames.Count
                     pbrDownload.Increment(1)
                 Catch ex1 As Exception
-                    ModComman.JK_LogWritterText(ex, "FrmUpdationStart_DownloadAll4_1")
+                    ModComman.JK_LogWritterText(ex1, "FrmUpdationStart_DownloadAll4_1")
                 End Try
             End Try
 
@@ -264,6 +264,7 @@ Partial Public Class FrmUpdationStart
             Application.Exit()
         End Try
         _activeDownloadClient = Nothing
+        client.Dispose()
 
         If MainModule._stopRequested Then
             FinishCanceledUpdate()

@@ -315,8 +315,9 @@ Partial Public Class FrmUpdationStart
                     Catch ex As Exception
                     End Try
                     My.Computer.FileSystem.WriteAllText((Path.Combine(My.Application.Info.DirectoryPath, "allowReStartSys.txt")), IServeris, False)
-                    My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True). _
-                    SetValue(Application.ProductName, Application.ExecutablePath)
+                    Using runKey = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)
+                        runKey.SetValue(Application.ProductName, Application.ExecutablePath)
+                    End Using
 
                     If IsCommandModeRun() Then
                         CommandModeConsole.WriteLine("Restart required to finish update. Pending restart marker created.")

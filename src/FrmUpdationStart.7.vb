@@ -367,9 +367,9 @@ Partial Public Class FrmUpdationStart
 
             For Each service As Management.ManagementObject In query.Get()
                 Dim pathName As String = service("PathName").ToString()
-                ' Keeps the text before the first space and strips double quotes, so any arguments
+                ' Keeps the quoted path, or else the text before the first space, so any arguments
                 ' after the path are dropped.
-                Dim serviceExeFilePath As String = pathName.Split(" "c)(0).Trim(""""c)
+                Dim serviceExeFilePath As String = If(pathName.StartsWith(""""), pathName.Split(""""c)(1), pathName.Split(" "c)(0))
 
                 If System.IO.File.Exists(serviceExeFilePath) Then
                     ' Only the executable file is removed. The service registration itself is not

@@ -621,8 +621,9 @@ Module MainModule
             Fail = True
         End Try
         Try
-            Dim key As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)
-            If key IsNot Nothing Then key.DeleteValue(Application.ProductName, False)
+            Using key As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)
+                If key IsNot Nothing Then key.DeleteValue(Application.ProductName, False)
+            End Using
         Catch
         End Try
         Try
@@ -969,7 +970,7 @@ Module MainModule
                     getReq.AddRange(0, 0) ' Request only first byte
                     getReq.Timeout = 6000 ' 6 seconds timeout
                     Using response As HttpWebResponse = DirectCast(getReq.GetResponse(), HttpWebResponse)
-                        available = (response.StatusCode = HttpStatusCode.OK)
+                        available = (response.StatusCode = HttpStatusCode.OK OrElse response.StatusCode = HttpStatusCode.PartialContent)
                     End Using
                 Catch exGet As Exception
                     available = False

@@ -85,6 +85,10 @@ Public Class Repair
             Using resp = CType(req.GetResponse(), HttpWebResponse)
                 Return resp.StatusCode = HttpStatusCode.OK
             End Using
+        Catch ex As WebException When ex.Response IsNot Nothing
+            ' The error response holds its connection until it is closed.
+            ex.Response.Close()
+            Return False
         Catch
             ' A 404, a network error or a malformed URL all count as missing.
             Return False

@@ -75,6 +75,10 @@ Public Class frmShadow
         tahho3.AddArc(m_width - 7, 3, 7, 8, 225, 180)
         myRegion.Union(tahho3)
         Me.Region = myRegion
+        myPath.Dispose()
+        tahho1.Dispose()
+        tahho2.Dispose()
+        tahho3.Dispose()
         Me.Show()
 
 
