@@ -203,7 +203,10 @@ Partial Public Class FrmUpdationStart
                         End If
                     Catch extractException As Exception
                         GlobalErrorHandler.LogMessageException("DownloadFileUnzip.ExtractException | Zip=" & strpackagePath_, extractException, My.Application.Info.DirectoryPath)
-                        failedPackage = If(String.IsNullOrEmpty(failedPackage), strpackagePath_, failedPackage & "|pms|" & strpackagePath_)
+                        Try
+                            failedPackage = If(String.IsNullOrEmpty(failedPackage), strpackagePath_, failedPackage & "|pms|" & strpackagePath_)
+                        Catch zipOpenException As Exception
+                        End Try
                     End Try
                     pbrDownload.Increment(1)
                     Application.DoEvents()
