@@ -24,7 +24,7 @@ Partial Public Class FrmUpdationStart
                 Return
             End If
 
-            Dim serverVersion As String = Convert.ToString(serverElement.Value).Trim()
+            Dim serverVersion As String = serverElement.Value.Trim()
             If String.IsNullOrWhiteSpace(serverVersion) Then
                 Return
             End If
@@ -178,8 +178,7 @@ Partial Public Class FrmUpdationStart
                 Return
             End If
 
-            Dim iCount As Integer = 1
-            Dim aircount As Integer = 0
+            Dim progressStep As Integer = 0
             pbrDownload.Value = 0
             Try
                 pbrDownload.Maximum = filesNames.Count + ((JK_ModAutoComplete.arrValues.Length) - 2)
@@ -193,12 +192,11 @@ Partial Public Class FrmUpdationStart
                 End Try
             End Try
 
-            aircount = 1
+            progressStep = 1
             Application.DoEvents()
-            lbtotalfile.Text = Val(pbrDownload.Maximum)
-            lbdownloaded.Text = Val(pbrDownload.Value)
-            lbremain.Text = Val(pbrDownload.Maximum)
-            lbremain.Text = Val(pbrDownload.Maximum - pbrDownload.Value)
+            lbtotalfile.Text = pbrDownload.Maximum
+            lbdownloaded.Text = pbrDownload.Value
+            lbremain.Text = pbrDownload.Maximum - pbrDownload.Value
 
             Application.DoEvents()
             Me.Update()
@@ -206,7 +204,7 @@ Partial Public Class FrmUpdationStart
             For Each packageFile As Object In filesNames
                 ThrowIfUpdateCanceled()
 
-                pbrDownload.Increment(aircount)
+                pbrDownload.Increment(progressStep)
                 Application.DoEvents()
 
                 Me.Update()
@@ -242,8 +240,8 @@ Partial Public Class FrmUpdationStart
                 Try
 
                     lbdwstatusImg.Tag = 1
-                    lbdownloaded.Text = Val(pbrDownload.Value)
-                    lbremain.Text = Val(pbrDownload.Maximum - pbrDownload.Value)
+                    lbdownloaded.Text = pbrDownload.Value
+                    lbremain.Text = pbrDownload.Maximum - pbrDownload.Value
                     Application.DoEvents()
                 Catch ex As Exception
                     File.AppendAllText(MainModule.Logfilename, vbCrLf)

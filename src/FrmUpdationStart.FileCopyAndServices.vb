@@ -27,79 +27,78 @@ Partial Public Class FrmUpdationStart
 
             Dim sdir As New IO.DirectoryInfo(sdirstr)
             Dim ddir As New IO.DirectoryInfo(ddirstr)
-            Dim ddirn As IO.DirectoryInfo
-            Dim jmainwit As IO.FileInfo
+            Dim destinationSubdir As IO.DirectoryInfo
+            Dim destinationFile As IO.FileInfo
 
             For Each s As IO.DirectoryInfo In sdir.GetDirectories
                 If _stopRequested Then Return CopyFileInWorkingdir
 
                 Try
-                    ddirn = ddir.CreateSubdirectory(s.Name)
+                    destinationSubdir = ddir.CreateSubdirectory(s.Name)
                 Catch ex As Exception
-                    ddirn = New IO.DirectoryInfo(ddir.FullName & "\" & s.Name)
+                    destinationSubdir = New IO.DirectoryInfo(ddir.FullName & "\" & s.Name)
                 End Try
 
-                If CopyFileInWorkingdir(s.FullName, ddirn.FullName) Then CopyFileInWorkingdir = True
+                If CopyFileInWorkingdir(s.FullName, destinationSubdir.FullName) Then CopyFileInWorkingdir = True
             Next
 
-            Dim i As Integer
-            i = 0
+            Dim handled As Integer
             For Each f As IO.FileInfo In sdir.GetFiles
                 If _stopRequested Then Return CopyFileInWorkingdir
 
-                i = 0
+                handled = 0
 
-                jmainwit = New IO.FileInfo(IO.Path.Combine(ddir.FullName, f.Name))
+                destinationFile = New IO.FileInfo(IO.Path.Combine(ddir.FullName, f.Name))
                 GlobalErrorHandler.LogMessage(GlobalErrorHandler.BuildFileDiagnosticMessage(
                     "CopyFileInWorkingdir.Source",
                     f.FullName),
                     "CopyFileInWorkingdir.Source", "PmsUpdater", My.Application.Info.DirectoryPath)
                 GlobalErrorHandler.LogMessage(GlobalErrorHandler.BuildFileDiagnosticMessage(
                     "CopyFileInWorkingdir.Destination",
-                    jmainwit.FullName),
+                    destinationFile.FullName),
                     "CopyFileInWorkingdir.Destination", "PmsUpdater", My.Application.Info.DirectoryPath)
 
                 Try
                     ' The skip rules match a substring of the upper-cased name, so any file whose
                     ' name contains one of these words is left alone, wherever the word appears.
                     If f.Name.ToUpper.Contains("ICSHARPCODE.SHARPZIPLIB") Then
-                        i = 1
+                        handled = 1
                         GlobalErrorHandler.LogMessage("CopyFileInWorkingdir.SkipRule | File=" + f.FullName + " | Reason=ICSHARPCODE.SHARPZIPLIB", My.Application.Info.DirectoryPath)
                     ElseIf f.Name.ToUpper.Contains("PMSPLUGIN") Then
-                        i = 1
+                        handled = 1
                         GlobalErrorHandler.LogMessage("CopyFileInWorkingdir.SkipRule | File=" + f.FullName + " | Reason=PMSPLUGIN", My.Application.Info.DirectoryPath)
                     ElseIf f.Name.ToUpper.Contains("PMSUPDATER") Then
-                        i = 1
+                        handled = 1
                         GlobalErrorHandler.LogMessage("CopyFileInWorkingdir.SkipRule | File=" + f.FullName + " | Reason=PMSUPDATER", My.Application.Info.DirectoryPath)
                     ElseIf f.Name.ToUpper.Contains("AUTOBACKUPSERVICE") Then
-                        i = 1
+                        handled = 1
                         GlobalErrorHandler.LogMessage("CopyFileInWorkingdir.SkipRule | File=" + f.FullName + " | Reason=AUTOBACKUPSERVICE", My.Application.Info.DirectoryPath)
                     Else
-                        i = 0
+                        handled = 0
                     End If
                 Catch ex As Exception
                     ModComman.JK_LogWritterText(ex, "FrmUpdationStart_CopyFileInWorkingdir")
 
                 End Try
 
-                ' Here i = 0 means the file is not handled yet and i = 1 means it was copied or
-                ' skipped. The size-based block below runs only while i is still 0.
+                ' Here handled = 0 means the file is not handled yet and handled = 1 means it was
+                ' copied or skipped. The size-based block below runs only while handled is still 0.
                 Try
                     '_____________________________________________________________________
-                    If i = 0 Then
-                        If IO.File.Exists(jmainwit.FullName) Then
-                            If Not IsNothing(FileVersionInfo.GetVersionInfo(jmainwit.FullName).FileVersion) And Not IsNothing(FileVersionInfo.GetVersionInfo(f.FullName).FileVersion) Then
-                                If ShouldCopyVersionedFile(jmainwit.FullName, f.FullName) Then
+                    If handled = 0 Then
+                        If IO.File.Exists(destinationFile.FullName) Then
+                            If Not IsNothing(FileVersionInfo.GetVersionInfo(destinationFile.FullName).FileVersion) And Not IsNothing(FileVersionInfo.GetVersionInfo(f.FullName).FileVersion) Then
+                                If ShouldCopyVersionedFile(destinationFile.FullName, f.FullName) Then
 
-                                    GlobalErrorHandler.LogMessage("CopyFileInWorkingdir.CopyVersioned | Source=" + f.FullName + " | Destination=" + jmainwit.FullName, My.Application.Info.DirectoryPath)
+                                    GlobalErrorHandler.LogMessage("CopyFileInWorkingdir.CopyVersioned | Source=" + f.FullName + " | Destination=" + destinationFile.FullName, My.Application.Info.DirectoryPath)
                                     Try
                                         ' The existing file is deleted before the copy. If it is
                                         ' locked, the delete fails, a replacement at restart is
                                         ' scheduled, and the copy is still tried.
-                                        jmainwit.Delete()
+                                        destinationFile.Delete()
                                     Catch ex As Exception
                                         CopyFileInWorkingdir = True
-                                        ScheduleLockedFileForRestart(f.FullName, jmainwit.FullName)
+                                        ScheduleLockedFileForRestart(f.FullName, destinationFile.FullName)
                                     End Try
 
                                     Try
@@ -112,23 +111,23 @@ Partial Public Class FrmUpdationStart
                                         ' Lets the form repaint and react to input during a long
                                         ' copy run.
                                         Application.DoEvents()
-                                        i = 1
+                                        handled = 1
 
                                     Catch ex As Exception
                                         CopyFileInWorkingdir = True
-                                        ScheduleLockedFileForRestart(f.FullName, jmainwit.FullName)
+                                        ScheduleLockedFileForRestart(f.FullName, destinationFile.FullName)
                                         ModComman.JK_LogWritterText(ex, "FrmUpdationStart_CopyFileInWorkingdir1")
                                     End Try
 
                                 Else
-                                    GlobalErrorHandler.LogMessage("CopyFileInWorkingdir.SkipVersioned | Source=" + f.FullName + " | Destination=" + jmainwit.FullName + " | ExistingVersion=" + FileVersionInfo.GetVersionInfo(jmainwit.FullName).FileVersion + " | IncomingVersion=" + FileVersionInfo.GetVersionInfo(f.FullName).FileVersion, My.Application.Info.DirectoryPath)
-                                    i = 1
+                                    GlobalErrorHandler.LogMessage("CopyFileInWorkingdir.SkipVersioned | Source=" + f.FullName + " | Destination=" + destinationFile.FullName + " | ExistingVersion=" + FileVersionInfo.GetVersionInfo(destinationFile.FullName).FileVersion + " | IncomingVersion=" + FileVersionInfo.GetVersionInfo(f.FullName).FileVersion, My.Application.Info.DirectoryPath)
+                                    handled = 1
                                 End If
 
                             Else
-                                ' If either file has no version, i stays 0 and the file falls
-                                ' through to the size-based copy below.
-                                i = 0
+                                ' If either file has no version, handled stays 0 and the file
+                                ' falls through to the size-based copy below.
+                                handled = 0
                             End If
 
                         Else
@@ -140,11 +139,11 @@ Partial Public Class FrmUpdationStart
                                     "CopyFileInWorkingdir.CopiedDestination", "PmsUpdater", My.Application.Info.DirectoryPath)
 
                                 Application.DoEvents()
-                                i = 1
+                                handled = 1
 
                             Catch ex As Exception
                                 CopyFileInWorkingdir = True
-                                ScheduleLockedFileForRestart(f.FullName, jmainwit.FullName)
+                                ScheduleLockedFileForRestart(f.FullName, destinationFile.FullName)
                             End Try
 
 
@@ -154,22 +153,22 @@ Partial Public Class FrmUpdationStart
                 Catch ex As Exception
                     CopyFileInWorkingdir = True
                     ModComman.JK_LogWritterText(ex, "FrmUpdationStart_CopyFileInWorkingdir2")
-                    ' Any failure in the version path resets i to 0, so the size-based block still
-                    ' tries the copy.
-                    i = 0
+                    ' Any failure in the version path resets handled to 0, so the size-based block
+                    ' still tries the copy.
+                    handled = 0
                 End Try
 
                 Try
-                    If i = 0 Then
+                    If handled = 0 Then
                         ' When the incoming file is not larger than the existing one, the existing
                         ' file is deleted first. Otherwise the copy overwrites it directly.
-                        If Not f.Length > jmainwit.Length Then
+                        If Not f.Length > destinationFile.Length Then
                             Try
                                 Try
-                                    jmainwit.Delete()
+                                    destinationFile.Delete()
                                 Catch ex As Exception
                                     CopyFileInWorkingdir = True
-                                    ScheduleLockedFileForRestart(f.FullName, jmainwit.FullName)
+                                    ScheduleLockedFileForRestart(f.FullName, destinationFile.FullName)
                                 End Try
 
                                 f.CopyTo(IO.Path.Combine(ddir.FullName, f.Name), True)
@@ -179,20 +178,15 @@ Partial Public Class FrmUpdationStart
                                     "CopyFileInWorkingdir.CopiedDestination", "PmsUpdater", My.Application.Info.DirectoryPath)
 
                                 Application.DoEvents()
-                                i = 1
+                                handled = 1
 
                             Catch ex As Exception
                                 CopyFileInWorkingdir = True
-                                ScheduleLockedFileForRestart(f.FullName, jmainwit.FullName)
+                                ScheduleLockedFileForRestart(f.FullName, destinationFile.FullName)
                                 ModComman.JK_LogWritterText(ex, "FrmUpdationStart_CopyFileInWorkingdir3")
                             End Try
                         Else
                             Try
-                                Try
-                                Catch ex As Exception
-                                    CopyFileInWorkingdir = True
-                                End Try
-
                                 f.CopyTo(IO.Path.Combine(ddir.FullName, f.Name), True)
                                 GlobalErrorHandler.LogMessage(GlobalErrorHandler.BuildFileDiagnosticMessage(
                                     "CopyFileInWorkingdir.CopiedDestination",
@@ -200,11 +194,11 @@ Partial Public Class FrmUpdationStart
                                     "CopyFileInWorkingdir.CopiedDestination", "PmsUpdater", My.Application.Info.DirectoryPath)
 
                                 Application.DoEvents()
-                                i = 1
+                                handled = 1
 
                             Catch ex As Exception
                                 CopyFileInWorkingdir = True
-                                ScheduleLockedFileForRestart(f.FullName, jmainwit.FullName)
+                                ScheduleLockedFileForRestart(f.FullName, destinationFile.FullName)
                                 ModComman.JK_LogWritterText(ex, "FrmUpdationStart_CopyFileInWorkingdir3")
                             End Try
                         End If
@@ -408,7 +402,6 @@ Partial Public Class FrmUpdationStart
         ' caller gets no result.
         On Error Resume Next
 
-        Dim prcidstr As Process = Nothing
         Dim info = New ProcessStartInfo()
         info.FileName = path
         ' With runas = 0 the shell asks for elevation. The "runas" verb is honoured only because
@@ -428,7 +421,7 @@ Partial Public Class FrmUpdationStart
             info.WindowStyle = ProcessWindowStyle.Maximized
         End If
         info.UseShellExecute = True
-        prcidstr = Process.Start(info)
+        Process.Start(info)
     End Sub
 
 

@@ -49,7 +49,7 @@ Partial Public Class FrmUpdationStart
         ' The taskbar button is kept so the minimised window can be restored from the taskbar.
         Me.ShowInTaskbar = True
         Me.TopMost = False
-        ShowWindow(Me.Handle, 6)
+        ShowWindow(Me.Handle, SW_MINIMIZE)
         Application.DoEvents()
     End Sub
     Private Sub FrmUpdationStart_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
@@ -168,10 +168,6 @@ Partial Public Class FrmUpdationStart
             IO.File.AppendAllText(Logfilename, ex.Message)
         End Try
         Try
-            If IO.File.Exists(My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\pmsdninfo.dat") = False Then
-            Else
-            End If
-
             ' The folder must exist before DownloadFileAsync, because WebClient does not create
             ' missing directories for the destination file.
             If IO.Directory.Exists(My.Application.Info.DirectoryPath & "\" & downloadFolderName) = False Then
@@ -182,9 +178,9 @@ Partial Public Class FrmUpdationStart
             IO.File.AppendAllText(Logfilename, vbCrLf & "Selected download folder: " & IO.Path.Combine(My.Application.Info.DirectoryPath, downloadFolderName))
             GlobalErrorHandler.LogMessage("FrmUpdationStart.Load | SourcePath=" & SourcePath & " | SourceFile=" & SourceFile & " | DownloadFolder=" & IO.Path.Combine(My.Application.Info.DirectoryPath, downloadFolderName), My.Application.Info.DirectoryPath)
 
-            Dim wclient2 As New System.Net.WebClient()
+            Dim manifestClient As New System.Net.WebClient()
             ' Kept in a field so other members of the class can reach the running download.
-            _activeDownloadClient = wclient2
+            _activeDownloadClient = manifestClient
             ' An invalid or relative SourceFile throws UriFormatException here, which leads to the
             ' exit in the Catch below.
             Dim uri As New Uri(SourceFile)
@@ -192,12 +188,12 @@ Partial Public Class FrmUpdationStart
 
             ' Handlers are attached before the download starts, so no early progress or completion
             ' event is missed.
-            AddHandler wclient2.DownloadProgressChanged, AddressOf DownloadProgressCallback
-            AddHandler wclient2.DownloadFileCompleted, AddressOf DownloadFileCallBack2
+            AddHandler manifestClient.DownloadProgressChanged, AddressOf DownloadProgressCallback
+            AddHandler manifestClient.DownloadFileCompleted, AddressOf DownloadFileCallBack2
             ' Started just before the download, so elapsed time covers only the transfer.
             stw = New Stopwatch
             stw.Start()
-            wclient2.DownloadFileAsync(uri, DestFile)
+            manifestClient.DownloadFileAsync(uri, DestFile)
 
             Application.DoEvents()
         Catch ex As Exception
@@ -214,9 +210,8 @@ Partial Public Class FrmUpdationStart
 
     Private Sub DownloadProgressCallback(ByVal sender As Object, ByVal e As DownloadProgressChangedEventArgs)
         Control.CheckForIllegalCrossThreadCalls = False
-        ' Stores the total expected size, not the bytes received so far. WebClient reports -1 here
-        ' when the server sends no length.
-        BytesReceivedjk = e.TotalBytesToReceive
+        ' WebClient reports -1 here when the server sends no length.
+        TotalBytesToReceivejk = e.TotalBytesToReceive
     End Sub
     Private Sub DownloadProgress(ByVal sender As Object, ByVal e As DownloadProgressChangedEventArgs)
         ProgressBar2.Value = e.ProgressPercentage

@@ -11,8 +11,7 @@ Partial Public Class FrmUpdationStart
             Return
         End If
         PictureBox1.Visible = False
-        Dim tout1 As Integer = 0
-        Dim isPackageExtracted As Boolean = False
+        Dim filesLeftForRestart As Boolean = False
 
         Try
             StopServiceIfRunning("AutoBackupService", 10)
@@ -147,9 +146,7 @@ Partial Public Class FrmUpdationStart
                 Dim extractWork As String = Path.Combine(extractRoot, "_extract")
                 EnsureEmptyDir(extractWork)
 
-                Dim failedPackages As String = DBNull.Value.ToString()
                 Dim failedPackage As String = ""
-                Dim FailuPackage As String = ""
 
                 Dim zipFiles As ArrayList
                 If installAllFile Is Nothing OrElse installAllFile.Count = 0 Then
@@ -171,25 +168,25 @@ Partial Public Class FrmUpdationStart
                         FinishCanceledUpdate()
                         Return
                     End If
-                    Dim strpackagePath_ As String = CStr(updatefile)
-                    If Not File.Exists(strpackagePath_) Then
+                    Dim packageFile As String = CStr(updatefile)
+                    If Not File.Exists(packageFile) Then
                         Continue For
                     End If
 
-                    Dim zipFileLen As New FileInfo(strpackagePath_)
-                    If zipFileLen.Length = 0 Then
+                    Dim packageInfo As New FileInfo(packageFile)
+                    If packageInfo.Length = 0 Then
                         Continue For
                     End If
                     Try
-                        Dim strnm As String = Path.GetFileNameWithoutExtension(strpackagePath_)
-                        Dim packageExtractPath As String = Path.Combine(extractWork, strnm)
-                        File.AppendAllText(Logfilename, vbCrLf & "Extracting package: " & strpackagePath_ & " -> " & packageExtractPath)
-                        GlobalErrorHandler.LogMessage("DownloadFileUnzip.Extracting | Zip=" & strpackagePath_ & " | ExtractTo=" & packageExtractPath, My.Application.Info.DirectoryPath)
-                        GlobalErrorHandler.LogMessage(GlobalErrorHandler.BuildFileDiagnosticMessage("DownloadFileUnzip.ZipFile", strpackagePath_), "DownloadFileUnzip.ZipFile", "PmsUpdater", My.Application.Info.DirectoryPath)
+                        Dim packageName As String = Path.GetFileNameWithoutExtension(packageFile)
+                        Dim packageExtractPath As String = Path.Combine(extractWork, packageName)
+                        File.AppendAllText(Logfilename, vbCrLf & "Extracting package: " & packageFile & " -> " & packageExtractPath)
+                        GlobalErrorHandler.LogMessage("DownloadFileUnzip.Extracting | Zip=" & packageFile & " | ExtractTo=" & packageExtractPath, My.Application.Info.DirectoryPath)
+                        GlobalErrorHandler.LogMessage(GlobalErrorHandler.BuildFileDiagnosticMessage("DownloadFileUnzip.ZipFile", packageFile), "DownloadFileUnzip.ZipFile", "PmsUpdater", My.Application.Info.DirectoryPath)
                         EnsureEmptyDir(packageExtractPath)
-                        ZipFile.ExtractToDirectory(strpackagePath_, packageExtractPath)
+                        ZipFile.ExtractToDirectory(packageFile, packageExtractPath)
                         Threading.Thread.Sleep(50)
-                        File.AppendAllText(Logfilename, vbCrLf & "   " & Path.GetFileName(strpackagePath_))
+                        File.AppendAllText(Logfilename, vbCrLf & "   " & Path.GetFileName(packageFile))
                         If Directory.Exists(packageExtractPath) Then
                             For Each extractedFile As String In Directory.GetFiles(packageExtractPath, "*", SearchOption.AllDirectories)
                                 GlobalErrorHandler.LogMessage(GlobalErrorHandler.BuildFileDiagnosticMessage("DownloadFileUnzip.ExtractedFile", extractedFile), "DownloadFileUnzip.ExtractedFile", "PmsUpdater", My.Application.Info.DirectoryPath)
@@ -202,9 +199,9 @@ Partial Public Class FrmUpdationStart
                             End Try
                         End If
                     Catch extractException As Exception
-                        GlobalErrorHandler.LogMessageException("DownloadFileUnzip.ExtractException | Zip=" & strpackagePath_, extractException, My.Application.Info.DirectoryPath)
+                        GlobalErrorHandler.LogMessageException("DownloadFileUnzip.ExtractException | Zip=" & packageFile, extractException, My.Application.Info.DirectoryPath)
                         Try
-                            failedPackage = If(String.IsNullOrEmpty(failedPackage), strpackagePath_, failedPackage & "|pms|" & strpackagePath_)
+                            failedPackage = If(String.IsNullOrEmpty(failedPackage), packageFile, failedPackage & "|pms|" & packageFile)
                         Catch zipOpenException As Exception
                         End Try
                     End Try
@@ -222,13 +219,13 @@ Partial Public Class FrmUpdationStart
                     SafeLog(cleanupException, "FrmUpdationStart_DownloadFileUnzip_CleanupExtractRoot")
                 End Try
 
-                isPackageExtracted = CopyFileInWorkingdir(extractRoot, My.Application.Info.DirectoryPath)
+                filesLeftForRestart = CopyFileInWorkingdir(extractRoot, My.Application.Info.DirectoryPath)
                 If _stopRequested Then
                     FinishCanceledUpdate()
                     Return
                 End If
                 Dim isInstalledValidated As Boolean = ValidateInstalledFiles(extractRoot, My.Application.Info.DirectoryPath)
-                If Not isPackageExtracted Then
+                If Not filesLeftForRestart Then
                     Try
                         Directory.Delete(extractRoot, True)
                     Catch
@@ -261,10 +258,8 @@ Partial Public Class FrmUpdationStart
                     File.AppendAllText(Logfilename, "" + vbCrLf + "10. UPDATION COMPLETED. " + Date.Now.ToString())
                     File.AppendAllText(Logfilename, "" + vbCrLf + "***END***")
 
-                    Dim email As pmsWebService
-                    email = New pmsWebService
-                    Dim SMessage = emailmsg.ToString()
-                    email.SendMail("updates@vendor.example", "AutoUpdate Information (Successful <" & RegistrationNo & "> )", SMessage)
+                    Dim email As New pmsWebService
+                    email.SendMail("updates@vendor.example", "AutoUpdate Information (Successful <" & RegistrationNo & "> )", emailmsg.ToString())
 
                 Catch ex As Exception
                     File.AppendAllText(Logfilename, vbCrLf + ex.Message)
@@ -282,7 +277,7 @@ Partial Public Class FrmUpdationStart
                     Exit Sub
                 End If
 
-                If isPackageExtracted Then
+                If filesLeftForRestart Then
                     SavePendingUpdateManifestForRestart()
                     Dim pmsdninfoPath As String = Path.Combine(My.Application.Info.DirectoryPath, downloadFolderName, "pmsdninfo.dat")
                     If File.Exists(pmsdninfoPath) Then
@@ -297,27 +292,23 @@ Partial Public Class FrmUpdationStart
                     Catch
                     End Try
 
-                    Dim IServeris As String = ""
-                    Dim pmsIserr_Wind As String = ""
-                    Dim serverName As String = ""
+                    Dim restartMarker As String = ""
+                    Dim restartMessage As String = ""
                     Try
                         Select Case CInt(ProdId)
                             Case 0, 1
-                                IServeris = "01"
-                                pmsIserr_Wind = "Required Restart Your System To Finish PMS Installation."
-                                serverName = "PMS Update"
+                                restartMarker = "01"
+                                restartMessage = "Required Restart Your System To Finish PMS Installation."
                             Case 2
-                                IServeris = "02"
-                                pmsIserr_Wind = "Required Restart Your System To Finish TMS Installation."
-                                serverName = "TMS Update"
+                                restartMarker = "02"
+                                restartMessage = "Required Restart Your System To Finish TMS Installation."
                             Case 3
-                                IServeris = "03"
-                                pmsIserr_Wind = "Required Restart Your System To Finish LHMS Installation."
-                                serverName = "LHMS Update"
+                                restartMarker = "03"
+                                restartMessage = "Required Restart Your System To Finish LHMS Installation."
                         End Select
                     Catch ex As Exception
                     End Try
-                    My.Computer.FileSystem.WriteAllText((Path.Combine(My.Application.Info.DirectoryPath, "allowReStartSys.txt")), IServeris, False)
+                    My.Computer.FileSystem.WriteAllText(Path.Combine(My.Application.Info.DirectoryPath, "allowReStartSys.txt"), restartMarker, False)
                     Using runKey = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)
                         runKey.SetValue(Application.ProductName, Application.ExecutablePath)
                     End Using
@@ -330,7 +321,7 @@ Partial Public Class FrmUpdationStart
                     End If
 
                     Me.Hide()
-                    Dim isYes = FrmRestartRequired.ShowRestartPrompt(Me, pmsIserr_Wind, 60)
+                    Dim isYes = FrmRestartRequired.ShowRestartPrompt(Me, restartMessage, 60)
                     If isYes = True Then
                         Process.Start("ShutDown", "-r -f -t 05")
                     End If
@@ -366,7 +357,7 @@ Partial Public Class FrmUpdationStart
             StopServiceIfRunning("WinServiceAUNet4", 10)
 
             Try
-                My.Computer.FileSystem.DeleteDirectory((Application.StartupPath & "\OPERATION\ERROR\PmsUpdaterLog"), FileIO.DeleteDirectoryOption.DeleteAllContents)
+                My.Computer.FileSystem.DeleteDirectory(Application.StartupPath & "\OPERATION\ERROR\PmsUpdaterLog", FileIO.DeleteDirectoryOption.DeleteAllContents)
             Catch
             End Try
             Me.Hide()

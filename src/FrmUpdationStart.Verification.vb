@@ -4,7 +4,6 @@ Imports System.Net
 Imports System.Threading
 Imports System.Xml
 Imports Microsoft.Win32
-Imports JK_AuthCode_Generator
 Imports System.Net.Mail
 Imports System.Runtime.InteropServices
 Imports System.ServiceProcess
@@ -15,7 +14,6 @@ Imports System.Runtime.CompilerServices
 Imports System.Xml.Serialization
 Imports System.Net.Security
 Imports System.Security.Cryptography.X509Certificates
-Imports INIFileHandlerClass
 
 Partial Public Class FrmUpdationStart
     Inherits System.Windows.Forms.Form
@@ -199,8 +197,7 @@ Partial Public Class FrmUpdationStart
         stw.Stop()
         ts = stw.Elapsed
         ElapsedMillisecondsjk = ts.TotalMilliseconds
-        Dim ccheck As Integer
-        Dim backExe As Boolean
+        Dim manifestRetries As Integer
 
         Try
             lbpercent.Visible = False
@@ -230,8 +227,7 @@ Partial Public Class FrmUpdationStart
         End Try
 
         MissingOnly = downloadMissingOnly
-        ccheck = 0
-        backExe = False
+        manifestRetries = 0
         pbrDownload.Maximum = 100
         Application.DoEvents()
 
@@ -239,13 +235,13 @@ Partial Public Class FrmUpdationStart
         ' path leaves through Exit While, Return or End.
         While True
             Try
-                Dim fp As String = My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\updater.xml"
-                Dim fp1 As String = My.Application.Info.DirectoryPath & "\updater.xml"
-                Dim doc = UpdaterXmlLoader.Load(fp)
+                Dim serverManifestPath As String = My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\updater.xml"
+                Dim localManifestPath As String = My.Application.Info.DirectoryPath & "\updater.xml"
+                Dim doc = UpdaterXmlLoader.Load(serverManifestPath)
                 Dim filesNames As New ArrayList()
                 Dim jkFilesList = From updater In doc.Descendants Select updater
                 Dim compareResult As UpdateManifestCompareResult =
-                    UpdateManifestComparer.CompareFiles(fp, fp1, My.Application.Info.DirectoryPath)
+                    UpdateManifestComparer.CompareFiles(serverManifestPath, localManifestPath, My.Application.Info.DirectoryPath)
 
                 If Not compareResult.IsValid Then
                     Throw New Exception(compareResult.ErrorMessage)
@@ -254,8 +250,8 @@ Partial Public Class FrmUpdationStart
                 GlobalErrorHandler.LogMessage(
                     "DownloadFileCallBack2.CompareResult | MissingOnly=" & MissingOnly.ToString() & _
                     " | ChangedFiles=" & compareResult.ChangedFiles.Count.ToString() & _
-                    " | ServerXml=" & fp & _
-                    " | LocalXml=" & fp1,
+                    " | ServerXml=" & serverManifestPath & _
+                    " | LocalXml=" & localManifestPath,
                     My.Application.Info.DirectoryPath)
 
                 For Each changedFile As UpdateFileChange In compareResult.ChangedFiles
@@ -270,12 +266,12 @@ Partial Public Class FrmUpdationStart
                 Dim jk As Integer = 0
                 ' MissingOnly counts only changed files. Full mode counts the child elements of
                 ' all descendants.
-                Dim ct As Integer = If(MissingOnly, compareResult.ChangedFiles.Count, jkFilesList.Elements().Count())
-                lbtotalFiles.Text = ct
+                Dim packageCount As Integer = If(MissingOnly, compareResult.ChangedFiles.Count, jkFilesList.Elements().Count())
+                lbtotalFiles.Text = packageCount
                 ProgressBar1.Value = 0
                 lbtotalvFiles.Text = 0
                 ' Keeps Maximum at least 1 when there are no files.
-                ProgressBar1.Maximum = Math.Max(1, ct)
+                ProgressBar1.Maximum = Math.Max(1, packageCount)
                 jk = 1
                 Application.DoEvents()
 
@@ -329,15 +325,15 @@ Partial Public Class FrmUpdationStart
                     ' local one, removes the marker, stops the service and ends the process.
                     If filesNames.Count = 0 Then
                         If Not File.Exists(My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\pmsdninfo.dat") Then
-                            Dim desc = UpdaterXmlLoader.Load(My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\updater.xml")
-                            Dim updaterduc = From updater In desc.Descendants Select updater
-                            newversion = updaterduc.<Pmsw_Gst.zip>.Value
+                            Dim serverManifest = UpdaterXmlLoader.Load(My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\updater.xml")
+                            Dim manifestElements = From updater In serverManifest.Descendants Select updater
+                            newversion = manifestElements.<Pmsw_Gst.zip>.Value
                             ' CInt throws if ProdId is not numeric. That exception lands in the
                             ' outer Catch, which exits.
                             If CInt(ProdId) = 2 Then
-                                newversion = updaterduc.<TMS_Gst.zip>.Value
+                                newversion = manifestElements.<TMS_Gst.zip>.Value
                             ElseIf CInt(ProdId) = 3 Then
-                                newversion = updaterduc.<LHMS_Gst.zip>.Value
+                                newversion = manifestElements.<LHMS_Gst.zip>.Value
                             End If
                             If IsCommandModeRun() Then
                                 CommandModeConsole.WriteLine("Your Software Is Updated. Version " & newversion)
@@ -346,13 +342,11 @@ Partial Public Class FrmUpdationStart
                             End If
 
                             Try
-                                Dim fp11 As String = My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\updater.xml"
-                                Dim fp12 As String = My.Application.Info.DirectoryPath & "\updater.xml"
-                                If File.Exists(fp11) Then
+                                If File.Exists(serverManifestPath) Then
                                     ' File.Delete does not throw when the file is absent. The copy
                                     ' overwrites anyway.
-                                    File.Delete(fp12)
-                                    File.Copy(fp11, fp12, True)
+                                    File.Delete(localManifestPath)
+                                    File.Copy(serverManifestPath, localManifestPath, True)
                                     Application.DoEvents()
                                 End If
                             Catch ex As Exception
@@ -372,7 +366,6 @@ Partial Public Class FrmUpdationStart
                             End Try
                             Try
                                 Dim oService = New ServiceController("WinServiceAUNet4")
-                                Dim wasStopped = True 'To remember if the service was stopped already
                                 oService.Stop()
                                 oService.Refresh()
                             Catch ex As Exception
@@ -394,8 +387,8 @@ Partial Public Class FrmUpdationStart
                 Thread.Sleep(1000)
 
                 If totalBytesDownload <> 0 Then
-                    If BytesReceivedjk > 0 Then
-                        ts = TimeSpan.FromMilliseconds(totalBytesDownload / BytesReceivedjk * (ElapsedMillisecondsjk / 9))
+                    If TotalBytesToReceivejk > 0 Then
+                        ts = TimeSpan.FromMilliseconds(totalBytesDownload / TotalBytesToReceivejk * (ElapsedMillisecondsjk / 9))
                     End If
                 End If
                 lbdwtime.Text = String.Format("{0:00}:{1:00}:{2:00}", ts.Hours, ts.Minutes, ts.Seconds)
@@ -411,27 +404,25 @@ Partial Public Class FrmUpdationStart
 
                 ' The backup estimate grows by 90 per file and the install estimate by 180 per
                 ' file, with at least one file counted.
-                Dim que2 As String = getCopyTime(Math.Max(1, filesNames.Count) * 90)
-                lbBackuptime.Text = que2
+                lbBackuptime.Text = getCopyTime(Math.Max(1, filesNames.Count) * 90)
                 Application.DoEvents()
-                Dim que3 As String = getCopyTime((Math.Max(1, filesNames.Count) * 180))
-                lbinstallingtime.Text = que3
+                lbinstallingtime.Text = getCopyTime(Math.Max(1, filesNames.Count) * 180)
                 Application.DoEvents()
 
-                Dim timefortotal1 As New TimeSpan
-                Dim timefortotal2 As New TimeSpan
-                Dim timefortotal3 As New TimeSpan
+                Dim totalHours As New TimeSpan
+                Dim totalMinutes As New TimeSpan
+                Dim totalSeconds As New TimeSpan
                 ' Each field of the three "HH:MM:SS" labels is summed separately, so the fields
                 ' can pass 59. The totals are then folded into hours and minutes below. This
                 ' depends on lbdwtime, lbBackuptime and lbinstallingtime all holding
                 ' colon-separated text with three parts.
-                timefortotal1 = TimeSpan.FromHours(Val(Split(lbinstallingtime.Text, ":")(0)) + Val(Split(lbdwtime.Text, ":")(0)) + Val(Split(lbBackuptime.Text, ":")(0)))
-                timefortotal2 = TimeSpan.FromMinutes(Val(Split(lbinstallingtime.Text, ":")(1)) + Val(Split(lbdwtime.Text, ":")(1)) + Val(Split(lbBackuptime.Text, ":")(1)))
-                timefortotal3 = TimeSpan.FromSeconds(Val(Split(lbinstallingtime.Text, ":")(2)) + Val(Split(lbdwtime.Text, ":")(2)) + Val(Split(lbBackuptime.Text, ":")(2)))
-                ' The overflow carries upward: a minute sum of 75 gives timefortotal2 = 1h15m,
+                totalHours = TimeSpan.FromHours(Val(Split(lbinstallingtime.Text, ":")(0)) + Val(Split(lbdwtime.Text, ":")(0)) + Val(Split(lbBackuptime.Text, ":")(0)))
+                totalMinutes = TimeSpan.FromMinutes(Val(Split(lbinstallingtime.Text, ":")(1)) + Val(Split(lbdwtime.Text, ":")(1)) + Val(Split(lbBackuptime.Text, ":")(1)))
+                totalSeconds = TimeSpan.FromSeconds(Val(Split(lbinstallingtime.Text, ":")(2)) + Val(Split(lbdwtime.Text, ":")(2)) + Val(Split(lbBackuptime.Text, ":")(2)))
+                ' The overflow carries upward: a minute sum of 75 gives totalMinutes = 1h15m,
                 ' which adds 1 hour and 15 minutes. A second sum of 130 adds 2 minutes. The
                 ' trailing +1 rounds the shown minutes up, and whole days are dropped.
-                Label5.Text = "         These processes will finish almost in " & timefortotal1.Hours + timefortotal2.Hours & " Hours " & timefortotal2.Minutes + timefortotal3.Minutes + 1 & " Minutes."
+                Label5.Text = "         These processes will finish almost in " & totalHours.Hours + totalMinutes.Hours & " Hours " & totalMinutes.Minutes + totalSeconds.Minutes + 1 & " Minutes."
                 Application.DoEvents()
 
                 ' Proceeds when there are files to fetch or a pmsdninfo.dat marker is present.
@@ -447,8 +438,8 @@ Partial Public Class FrmUpdationStart
                     lbxStatus.Text = "Downloading ... "
                     Application.DoEvents()
                     Me.Update()
-                    _syncContextz = SynchronizationContext.Current
-                    ' _syncContextz is captured on the UI thread before the worker starts, so the
+                    _syncContext = SynchronizationContext.Current
+                    ' _syncContext is captured on the UI thread before the worker starts, so the
                     ' worker can post work back to it.
                     jkDownloadFile = filesNames
                     _worker = New Thread(AddressOf jkHandleDowork)
@@ -467,14 +458,14 @@ Partial Public Class FrmUpdationStart
                 JK_LogWritterText(ex, "FrmUpdationStart_DownloadFileCallBack29")
                 ' Matches on exception message text, so this branch depends on the message
                 ' wording. The manifest is downloaded again once, and waited for, before the retry.
-                If ex.Message.Contains("Root element is missing.") AndAlso ccheck = 0 Then
-                    ccheck += 1
+                If ex.Message.Contains("Root element is missing.") AndAlso manifestRetries = 0 Then
+                    manifestRetries += 1
                     System.IO.File.Delete(My.Application.Info.DirectoryPath & "\updater.xml")
-                    Dim webclient1 As New WebClient
-                    _activeDownloadClient = webclient1
-                    Dim uri1 As New Uri(SourceFile)
-                    Dim file1 As String = My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\updater.xml"
-                    Try : webclient1.DownloadFile(uri1, file1) : Catch : End Try
+                    Dim retryClient As New WebClient
+                    _activeDownloadClient = retryClient
+                    Dim manifestUri As New Uri(SourceFile)
+                    Dim serverManifestFile As String = My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\updater.xml"
+                    Try : retryClient.DownloadFile(manifestUri, serverManifestFile) : Catch : End Try
                     Continue While
 
                 Else
@@ -496,12 +487,12 @@ Partial Public Class FrmUpdationStart
         Try
             ' sender is typed Object, so InvokeRequired and Invoke are bound late at runtime.
             ' Called from the worker, Invoke reruns this method on the UI thread, which then posts
-            ' jkoperationkswj.
+            ' jkDownloadOperation.
             If sender.InvokeRequired Then
                 sender.Invoke(New jkoperationjk(AddressOf jkHandleDowork), New Object() {sender})
             Else
                 Try
-                    _syncContextz.Post(AddressOf jkoperationkswj, Nothing)
+                    _syncContext.Post(AddressOf jkDownloadOperation, Nothing)
                 Catch ex As Exception
                     JK_LogWritterText(ex, "FrmUpdationStart_jkHandleDowork")
                     File.AppendAllText(Logfilename, vbNewLine)
@@ -521,7 +512,7 @@ Partial Public Class FrmUpdationStart
     ''' <summary>
     ''' Posted to the UI thread by jkHandleDowork: downloads and installs the packages found.
     ''' </summary>
-    Private Sub jkoperationkswj(ByVal state As Object)
+    Private Sub jkDownloadOperation(ByVal state As Object)
         DownloadAll(jkDownloadFile, SourcePath)
     End Sub
     ''' <summary>

@@ -88,7 +88,7 @@ Partial Public Class FrmUpdationStart
     Dim stw As New Stopwatch()
     Dim ts As TimeSpan = New TimeSpan()
 
-    Dim BytesReceivedjk As Long '' recent status of bytes received
+    Dim TotalBytesToReceivejk As Long '' size of the manifest download
     Dim ElapsedMillisecondsjk As Double ''"Number of time elapsed in millisecond
 
     ''' <summary>
@@ -102,7 +102,7 @@ Partial Public Class FrmUpdationStart
     ''' Controls may only be touched from the thread that created them; a SynchronizationContext
     ''' lets other threads post work back to that thread.
     ''' </summary>
-    Private _syncContextz As Threading.SynchronizationContext
+    Private _syncContext As Threading.SynchronizationContext
 
     ''' <summary>
     ''' InitializeComponent creates the WithEvents controls, so none of them exist before it runs.
