@@ -8,17 +8,16 @@ Public Class FrmConformForNewVersion
     Private Sub btnDiscard_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDiscard.Click
         On Error GoTo JK_ERR_HANDLER
         Control.CheckForIllegalCrossThreadCalls = False
-        Dim s As Object
+        Dim textFile As Object
         Dim ScriptPath As String
-        Dim ProcID As Integer
         Dim objJK As Object
         objJK = CreateObject("Scripting.FileSystemObject")
         If Not objJK.FolderExists(My.Application.Info.DirectoryPath & "\" & downloadFolderName) Then
             objJK.CreateFolder(My.Application.Info.DirectoryPath & "\" & downloadFolderName)
         End If
-        s = objJK.CreateTextFile(My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\aucheckstate.dat", True)
-        s.WriteLine("STOP")
-        s.Close()
+        textFile = objJK.CreateTextFile(My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\aucheckstate.dat", True)
+        textFile.WriteLine("STOP")
+        textFile.Close()
 
         ' This will stop windows service because it was automatically run before update
         ' and we asked this action during update so in this case closing the software is not required.
@@ -33,35 +32,35 @@ Public Class FrmConformForNewVersion
         ' Proceed with the un-installation
         If objJK.FileExists(My.Application.Info.DirectoryPath & "\UnInstallService.bat") = True Then
             ScriptPath = My.Application.Info.DirectoryPath & "\UnInstallService.bat"
-            ProcID = Shell(ScriptPath, AppWinStyle.Hide, True, 30000)
+            Shell(ScriptPath, AppWinStyle.Hide, True, 30000)
         Else
-            s = objJK.CreateTextFile(My.Application.Info.DirectoryPath & "\UnInstallService.bat", True)
-            s.WriteLine("set installutil=""C:\Windows\Microsoft.NET\Framework\v4.0.30319\installutil.exe""")
-            s.WriteLine("set service=WinServiceAUNet4.exe")
-            s.WriteLine("%installutil% -u %~dp0\%service%")
-            s.Close()
+            textFile = objJK.CreateTextFile(My.Application.Info.DirectoryPath & "\UnInstallService.bat", True)
+            textFile.WriteLine("set installutil=""C:\Windows\Microsoft.NET\Framework\v4.0.30319\installutil.exe""")
+            textFile.WriteLine("set service=WinServiceAUNet4.exe")
+            textFile.WriteLine("%installutil% -u %~dp0\%service%")
+            textFile.Close()
             ScriptPath = My.Application.Info.DirectoryPath & "\UnInstallService.bat"
-            ProcID = Shell(ScriptPath, AppWinStyle.Hide, True, 30000)
+            Shell(ScriptPath, AppWinStyle.Hide, True, 30000)
         End If
         If objJK.FileExists(My.Application.Info.DirectoryPath & "\InstallService.bat") = True Then
             ScriptPath = My.Application.Info.DirectoryPath & "\InstallService.bat"
-            ProcID = Shell(ScriptPath, AppWinStyle.Hide, False)
+            Shell(ScriptPath, AppWinStyle.Hide, False)
 
-            s = objJK.CreateTextFile(My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\aucheckstate.dat", True)
-            s.WriteLine("START")
-            s.Close()
+            textFile = objJK.CreateTextFile(My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\aucheckstate.dat", True)
+            textFile.WriteLine("START")
+            textFile.Close()
         Else
-            s = objJK.CreateTextFile(My.Application.Info.DirectoryPath & "\InstallService.bat", True)
-            s.WriteLine("set installutil=""C:\Windows\Microsoft.NET\Framework\v4.0.30319\installutil.exe""")
-            s.WriteLine("set service=WinServiceAUNet4.exe")
-            s.WriteLine("%installutil% %~dp0\%service%")
-            s.Close()
+            textFile = objJK.CreateTextFile(My.Application.Info.DirectoryPath & "\InstallService.bat", True)
+            textFile.WriteLine("set installutil=""C:\Windows\Microsoft.NET\Framework\v4.0.30319\installutil.exe""")
+            textFile.WriteLine("set service=WinServiceAUNet4.exe")
+            textFile.WriteLine("%installutil% %~dp0\%service%")
+            textFile.Close()
             ScriptPath = My.Application.Info.DirectoryPath & "\InstallService.bat"
-            ProcID = Shell(ScriptPath, AppWinStyle.Hide, False)
+            Shell(ScriptPath, AppWinStyle.Hide, False)
 
-            s = objJK.CreateTextFile(My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\aucheckstate.dat", True)
-            s.WriteLine("START")
-            s.Close()
+            textFile = objJK.CreateTextFile(My.Application.Info.DirectoryPath & "\" & downloadFolderName & "\aucheckstate.dat", True)
+            textFile.WriteLine("START")
+            textFile.Close()
         End If
         objJK = Nothing
         Me.Close()
@@ -165,10 +164,9 @@ JK_ERR_HANDLER:
 
         Me.Hide()
         ' existing continuation of installer flow
-        Dim thread1 As System.Threading.Thread = Nothing
-        thread1 = New System.Threading.Thread(AddressOf JK_ShowFrmUpdationStart)
-        thread1.Priority = Threading.ThreadPriority.Highest
-        thread1.Start()
+        Dim updateThread As New System.Threading.Thread(AddressOf JK_ShowFrmUpdationStart)
+        updateThread.Priority = Threading.ThreadPriority.Highest
+        updateThread.Start()
     End Sub
 
     Private Sub btnAllow_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAllow.Enter
@@ -180,11 +178,11 @@ JK_ERR_HANDLER:
     End Sub
 
     Private Sub btnclose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnclose.Click
-#Region "1. Stop timers"
+#Region "Stop timers"
         If Timer1 IsNot Nothing Then Timer1.Stop()
 #End Region
 
-#Region "2. Cancel background threads / tasks"
+#Region "Cancel background threads / tasks"
         If _worker IsNot Nothing Then
             Try
                 _stopRequested = True
@@ -201,7 +199,7 @@ JK_ERR_HANDLER:
         End If
 #End Region
 
-#Region "4. Stop UpdaterService if exists (and wait for full stop)"
+#Region "Stop UpdaterService if exists (and wait for full stop)"
         Try
             Dim serviceName = "WinServiceAUNet4"
             Dim serviceExists =
@@ -214,13 +212,12 @@ JK_ERR_HANDLER:
                         sc.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(10))
                     End If
                 End Using
-            Else
             End If
         Catch ex As Exception
         End Try
 #End Region
 
-#Region "5. Exit application"
+#Region "Exit application"
         Me.Close()
         Application.Exit()
 #End Region
@@ -368,9 +365,9 @@ JK_ERR_HANDLER:
         SourceFile = serverUrl & "updater.xml"
         ClearSelectedServerCheckpoint()
 
-        Dim waitcaption As New System.Threading.Thread(AddressOf ShowWait)
-        waitcaption.SetApartmentState(System.Threading.ApartmentState.STA)
-        waitcaption.Start()
+        Dim waitThread As New System.Threading.Thread(AddressOf ShowWait)
+        waitThread.SetApartmentState(System.Threading.ApartmentState.STA)
+        waitThread.Start()
 
         Dim updateAvailable As Boolean
         Dim summary As UpdateAvailabilitySummary

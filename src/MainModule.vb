@@ -120,13 +120,13 @@ Module MainModule
 
     Private Sub ShowWaitScreen()
         Try
-            Dim currentthread As New ThreadStart(Sub()
+            Dim showWaitStart As New ThreadStart(Sub()
                                                      Try
                                                          ShowWait()
                                                      Catch
                                                      End Try
                                                  End Sub)
-            _waitThread = New Thread(currentthread)
+            _waitThread = New Thread(showWaitStart)
             _waitThread.SetApartmentState(ApartmentState.STA)
             _waitThread.Start()
         Catch
@@ -426,7 +426,6 @@ Module MainModule
         If String.IsNullOrWhiteSpace(installPath) Then
             installPath = My.Application.Info.DirectoryPath
         End If
-        Dim Updated As Boolean = False
         If String.IsNullOrWhiteSpace(rSourcePath) Then Return False
         Try
             GlobalErrorHandler.LogMessage("CheckUpdate.Start | Source=" & rSourcePath & " | InstallPath=" & installPath & " | DownloadFolder=" & downloadFolderName, installPath)
@@ -470,11 +469,8 @@ Module MainModule
 
             ConfirmationCaption = GetUpdateMessage(currentVersion, newversion)
 
-            If compareResult.ChangedFiles.Count > 0 Then
-                Updated = True
-            End If
             GlobalErrorHandler.LogMessage("CheckUpdate.Required | CurrentVersion=" & currentVersion & " | NewVersion=" & newversion, installPath)
-            Return Updated
+            Return True
         Catch ex As Exception
             GlobalErrorHandler.LogMessageException("CheckUpdate.Exception", ex, installPath)
             LogError(ex, "CheckUpdate")
@@ -531,11 +527,11 @@ Module MainModule
 
     Private Function CompareVersions(ByVal oldV As String, ByVal newV As String) As Integer
         Try
-            Dim vOld As List(Of Long) = oldV.Split(CChar(".")).Select(Function(s As String) As Long
+            Dim vOld As List(Of Long) = oldV.Split("."c).Select(Function(s As String) As Long
                                                                           Dim n As Long
                                                                           Return If(Long.TryParse(s, n), n, 0)
                                                                       End Function).ToList()
-            Dim vNew As List(Of Long) = newV.Split(CChar(".")).Select(Function(s As String) As Long
+            Dim vNew As List(Of Long) = newV.Split("."c).Select(Function(s As String) As Long
                                                                           Dim n As Long
                                                                           Return If(Long.TryParse(s, n), n, 0)
                                                                       End Function).ToList()
@@ -658,15 +654,15 @@ Module MainModule
 
     Public Sub btnDiscardClick()
         Try
-            Dim vbmypathstr As String = System.AppDomain.CurrentDomain.BaseDirectory()
-            Dim upgradefolder As String = Path.Combine(vbmypathstr, downloadFolderName)
-            Dim uncompletefilepath As String = Path.Combine(upgradefolder, "aucheckstate.dat")
-            Dim unistalll_path As String = Path.Combine(vbmypathstr, "UnInstallService.bat")
-            Dim MyFile8 As Object = CreateObject("Scripting.FileSystemObject")
-            If Not MyFile8.FolderExists(upgradefolder) Then MyFile8.CreateFolder(upgradefolder)
-            Dim al_api8 = MyFile8.CreateTextFile(uncompletefilepath, True)
-            al_api8.WriteLine("STOP")
-            al_api8.Close()
+            Dim appFolder As String = System.AppDomain.CurrentDomain.BaseDirectory()
+            Dim upgradefolder As String = Path.Combine(appFolder, downloadFolderName)
+            Dim checkStatePath As String = Path.Combine(upgradefolder, "aucheckstate.dat")
+            Dim uninstallScriptPath As String = Path.Combine(appFolder, "UnInstallService.bat")
+            Dim fileSystem As Object = CreateObject("Scripting.FileSystemObject")
+            If Not fileSystem.FolderExists(upgradefolder) Then fileSystem.CreateFolder(upgradefolder)
+            Dim checkStateFile = fileSystem.CreateTextFile(checkStatePath, True)
+            checkStateFile.WriteLine("STOP")
+            checkStateFile.Close()
             If ServiceController.GetServices().Any(Function(s) s.ServiceName = ServiceNameAUS) Then
                 Using sc As New ServiceController(ServiceNameAUS)
                     If sc.Status = ServiceControllerStatus.Running OrElse sc.Status = ServiceControllerStatus.StartPending Then
@@ -676,16 +672,16 @@ Module MainModule
                     End If
                 End Using
             End If
-            If MyFile8.FileExists(unistalll_path) Then
-                Shell(unistalll_path, AppWinStyle.Hide, False)
+            If fileSystem.FileExists(uninstallScriptPath) Then
+                Shell(uninstallScriptPath, AppWinStyle.Hide, False)
             Else
-                Dim al_api7 = MyFile8.CreateTextFile(unistalll_path, True)
-                al_api7.WriteLine("set installutil=""C:\Windows\Microsoft.NET\Framework\v4.0.30319\installutil.exe""")
-                al_api7.WriteLine("set service=WinServiceAUNet4.exe")
-                al_api7.WriteLine("%installutil% -u %~dp0\%service%")
-                al_api7.Close()
+                Dim uninstallScript = fileSystem.CreateTextFile(uninstallScriptPath, True)
+                uninstallScript.WriteLine("set installutil=""C:\Windows\Microsoft.NET\Framework\v4.0.30319\installutil.exe""")
+                uninstallScript.WriteLine("set service=WinServiceAUNet4.exe")
+                uninstallScript.WriteLine("%installutil% -u %~dp0\%service%")
+                uninstallScript.Close()
 
-                Shell(unistalll_path, AppWinStyle.Hide, False)
+                Shell(uninstallScriptPath, AppWinStyle.Hide, False)
             End If
         Catch ex As Exception
             LogError(ex, "btnDiscardClick")
@@ -707,28 +703,28 @@ Module MainModule
                 CouldNotCopy = If(CopyFileInWorkingdir(subSdir.FullName, subDdir.FullName), True, CouldNotCopy)
             Next
             For Each Sfile In Sdir.GetFiles
-                Dim needtoavoidcomparre As Boolean = False
+                Dim skipFile As Boolean = False
                 Dim DesFilePath As String = Path.Combine(Ddir.FullName, Sfile.Name)
                 Dim DfInfo As New FileInfo(DesFilePath)
                 Dim fileName As String = Sfile.Name.ToUpperInvariant()
                 If fileName.Contains("ICSHARPCODE.SHARPZIPLIB") Then
-                    needtoavoidcomparre = True
+                    skipFile = True
                 End If
                 If fileName.Contains("PMSUPDATER") Then
-                    needtoavoidcomparre = True
+                    skipFile = True
                 End If
                 If fileName.Contains("AUTOBACKUPSERVICE") Then
-                    needtoavoidcomparre = True
+                    skipFile = True
                 End If
-                If Not needtoavoidcomparre = True Then
+                If Not skipFile = True Then
 
                     Try
                         If DfInfo.Exists = True Then
                             Dim Dversion As String = SafeFileVersion(DfInfo.FullName)
                             Dim Sversion As String = SafeFileVersion(Sfile.FullName)
                             If Not String.IsNullOrEmpty(Dversion) AndAlso Not String.IsNullOrEmpty(Sversion) Then
-                                ' Requirement No. 4 — only replace when the server's
-                                ' version is strictly higher than the installed one.
+                                ' Only replace when the server's version is strictly higher
+                                ' than the installed one.
                                 If CompareVersions(Dversion, Sversion) < 0 Then
                                     Try
                                         DfInfo.Delete()
