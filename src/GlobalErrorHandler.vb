@@ -221,7 +221,7 @@ Module GlobalErrorHandler
             Try
                 ' This popup does not depend on ErrorLogA.txt, so it appears even when nothing was
                 ' written.
-                MessageBox.Show($"{wnetLogMessage}", "Log Info", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(wnetLogMessage, "Log Info", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Catch
                 ' Alert shouldnt block logging.
             End Try

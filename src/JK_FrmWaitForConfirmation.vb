@@ -7,8 +7,6 @@ Public Class JK_FrmWaitForConfirmation
         x = Screen.PrimaryScreen.WorkingArea.Width - Me.Width
         y = Screen.PrimaryScreen.WorkingArea.Height - Me.Height
         Me.Location = New Point(x, y)
-        x = 0
-        y = 0
     End Sub
     Private Sub JK_FrmWaitForConfirmation_Load(sender As Object, e As EventArgs) Handles Me.Load
         Try

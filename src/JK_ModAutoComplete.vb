@@ -35,8 +35,8 @@ Module JK_ModAutoComplete
         On Error Resume Next
         Dim i As Long
         i = 0
-        Dim K As String
-        K = ""
+        Dim savedValue As String
+        savedValue = ""
         Dim pFilename As String
         If fname = "" Then
             pFilename = My.Application.Info.DirectoryPath + "\" + downloadFolderName + "\history.dat"
@@ -49,11 +49,11 @@ Module JK_ModAutoComplete
         End If
         Dim reader = New IO.StreamReader(pFilename, True)
         Do While reader.EndOfStream = False
-            K = reader.ReadLine()
+            savedValue = reader.ReadLine()
             ' Sized to the line count; a blank line leaves its slot unchanged, Nothing if new.
             ReDim Preserve pArrValues(i)
-            If K <> "" Then
-                pArrValues(i) = K
+            If savedValue <> "" Then
+                pArrValues(i) = savedValue
             End If
             i = i + 1
         Loop
@@ -64,8 +64,8 @@ Module JK_ModAutoComplete
         On Error Resume Next
         Dim i As Long
         i = 0
-        Dim K As String
-        K = ""
+        Dim savedValue As String
+        savedValue = ""
         Dim pFilename As String
         If fname = "" Then
             pFilename = My.Application.Info.DirectoryPath + "\" + downloadFolderName + "\history.dat"
@@ -81,10 +81,10 @@ Module JK_ModAutoComplete
         End If
         Dim reader = New IO.StreamReader(pFilename, True)
         Do While reader.EndOfStream = False
-            K = reader.ReadLine.Trim
+            savedValue = reader.ReadLine.Trim
             ReDim Preserve pArrValues(i)
-            If K <> "" Then
-                pArrValues(i) = K
+            If savedValue <> "" Then
+                pArrValues(i) = savedValue
             End If
             i = i + 1
         Loop

@@ -34,7 +34,7 @@ Public Module RebootFileReplace
             Dim moveOk As Boolean = MoveFileEx(sourceFilePath, targetFilePath, MOVEFILE_REPLACE_EXISTING Or MOVEFILE_DELAY_UNTIL_REBOOT)
             ' Both calls must succeed. If the delete fails but the move succeeds, this reports
             ' False while the move stays queued.
-            Dim scheduled As Boolean = If(deleteOk AndAlso moveOk, True, False)
+            Dim scheduled As Boolean = deleteOk AndAlso moveOk
 
             WriteScheduleLog(logFilePath, sourceFilePath, targetFilePath, scheduled)
             Return scheduled
@@ -53,9 +53,8 @@ Public Module RebootFileReplace
         Try
             If String.IsNullOrWhiteSpace(logFilePath) Then Return
 
-            Dim status As String = success.ToString()
             Dim message As String =
-                Environment.NewLine & "MoveFileEx reboot replace scheduled=" & status &
+                Environment.NewLine & "MoveFileEx reboot replace scheduled=" & success.ToString() &
                 " source=" & sourceFilePath &
                 " target=" & targetFilePath
 

@@ -207,7 +207,7 @@ Public Class UpdateManifestComparer
                 Dim missingAttr = fileElement.Attribute("serverMissing")
                 ' Only serverMissing="true", in any letter case, counts. Element names are
                 ' trimmed to match the manifest keys.
-                If missingAttr IsNot Nothing AndAlso String.Equals(Convert.ToString(missingAttr.Value), "true", StringComparison.OrdinalIgnoreCase) Then
+                If missingAttr IsNot Nothing AndAlso String.Equals(missingAttr.Value, "true", StringComparison.OrdinalIgnoreCase) Then
                     markers.Add(fileElement.Name.LocalName.Trim())
                 End If
             Next

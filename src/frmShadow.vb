@@ -55,30 +55,30 @@ Public Class frmShadow
 
         Dim myRegion As New Region(New Rectangle(0, 0, m_width, m_height))
         Dim myPath As New GraphicsPath()
-        Dim tahho1 As New GraphicsPath()
-        Dim tahho2 As New GraphicsPath()
-        Dim tahho3 As New GraphicsPath()
+        Dim leftEndArc As New GraphicsPath()
+        Dim cornerArc As New GraphicsPath()
+        Dim topEndArc As New GraphicsPath()
         ' Outline of a 5-pixel band along the right and bottom edges. The intersect below trims
         ' the full rectangle down to it.
-        Dim tahho1pt() As Point = {New Point(m_width - 5, 5), New Point(m_width, 10), _
+        Dim bandPoints() As Point = {New Point(m_width - 5, 5), New Point(m_width, 10), _
         New Point(m_width, m_height - 5), _
         New Point(m_width - 5, m_height), New Point(10, m_height), _
         New Point(5, m_height - 5), New Point(m_width - 5, m_height - 5)}
-        myPath.AddLines(tahho1pt)
+        myPath.AddLines(bandPoints)
         myRegion.Intersect(myPath)
 
         ' These arcs round off both ends of the band and its bottom-right corner.
-        tahho1.AddArc(3, Me.Height - 7, 8, 7, 45, 180)
-        myRegion.Union(tahho1)
-        tahho2.AddArc(m_width - 7, m_height - 7, 7, 7, 315, 180)
-        myRegion.Union(tahho2)
-        tahho3.AddArc(m_width - 7, 3, 7, 8, 225, 180)
-        myRegion.Union(tahho3)
+        leftEndArc.AddArc(3, Me.Height - 7, 8, 7, 45, 180)
+        myRegion.Union(leftEndArc)
+        cornerArc.AddArc(m_width - 7, m_height - 7, 7, 7, 315, 180)
+        myRegion.Union(cornerArc)
+        topEndArc.AddArc(m_width - 7, 3, 7, 8, 225, 180)
+        myRegion.Union(topEndArc)
         Me.Region = myRegion
         myPath.Dispose()
-        tahho1.Dispose()
-        tahho2.Dispose()
-        tahho3.Dispose()
+        leftEndArc.Dispose()
+        cornerArc.Dispose()
+        topEndArc.Dispose()
         Me.Show()
 
 

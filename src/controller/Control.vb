@@ -17,15 +17,15 @@ Namespace controller
             Dim rnd As Random = New Random(Environment.TickCount)
             Dim builder As StringBuilder = New StringBuilder()
 
-            Dim num1 As Integer
-            Dim num2 As Integer
-            For num1 = 0 To length - 1 Step 1
-                Dim num3 As Integer = 26
+            Dim index As Integer
+            Dim letterCode As Integer
+            For index = 0 To length - 1 Step 1
+                Dim alphabetLength As Integer = 26
                 ' Next(1, 27) yields 1 to 26, so after subtracting one the offset is 0 to 25
                 ' and 97 plus it stays within a to z.
-                Dim num4 As Integer = rnd.Next(1, num3 + 1) - 1
-                num2 = 97 + num4
-                builder.Append(ChrW(num2))
+                Dim letterOffset As Integer = rnd.Next(1, alphabetLength + 1) - 1
+                letterCode = 97 + letterOffset
+                builder.Append(ChrW(letterCode))
             Next
 
             Return builder.ToString()
@@ -37,10 +37,9 @@ Namespace controller
 
         Public Shared Function getHashedString(ByVal value As String) As String
             Dim bytes As Byte()
-            Dim [string] As String = [value]
             ' Splits on every "~", reverses the segments and joins them with no separator, so
             ' "ab~cd" becomes "cdab" before UTF-16 encoding and Base64.
-            Dim strArray As String() = [string].Split(New String() {"~"}, StringSplitOptions.None)
+            Dim strArray As String() = value.Split(New String() {"~"}, StringSplitOptions.None)
             Array.Reverse(strArray)
             bytes = Encoding.Unicode.GetBytes(String.Concat(strArray))
 
