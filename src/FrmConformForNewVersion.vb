@@ -163,7 +163,6 @@ JK_ERR_HANDLER:
         End If
 
         Me.Hide()
-        ' existing continuation of installer flow
         Dim updateThread As New System.Threading.Thread(AddressOf JK_ShowFrmUpdationStart)
         updateThread.Priority = Threading.ThreadPriority.Highest
         updateThread.Start()

@@ -57,9 +57,6 @@ Module MainModule
             ' service control is not available everywhere (not under Mono)
         End Try
 
-        '╔═════════════════════════════════════════════════════════════╗
-        '║ Add Error Handling                                         ║
-        '╚═════════════════════════════════════════════════════════════╝
         Try
             GlobalErrorHandler.InitGlobalErrorHandler()
         Catch

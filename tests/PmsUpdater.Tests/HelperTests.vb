@@ -1,7 +1,7 @@
 Imports System.Text
 
 ''' <summary>
-''' The public helpers that no screen uses yet (job 16).
+''' The public helpers that no screen uses yet.
 ''' </summary>
 Public Class HelperTests
     <Fact>
